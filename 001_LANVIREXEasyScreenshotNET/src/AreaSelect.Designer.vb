@@ -1,0 +1,3 @@
+Partial Class AreaSelect
+    Inherits LANVIREX.Drawing.ScreenAreaSelector
+End Class
