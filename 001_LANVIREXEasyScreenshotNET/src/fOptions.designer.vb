@@ -104,7 +104,7 @@ Partial Class fOptions
         Me.lvHotkeys = New System.Windows.Forms.ListView
         Me.pPlugins = New System.Windows.Forms.Panel
         Me.lbPlugins = New LANVIREX.EasyScreenshot_NET.clbPlugins
-        Me.ec = New LANVIREX.EasyScreenshot_NET.EventControl
+        Me.ec = New LANVIREX.EventControl
         lSeconds = New System.Windows.Forms.Label
         lTimeout = New System.Windows.Forms.Label
         lDigits = New System.Windows.Forms.Label
@@ -1094,7 +1094,7 @@ Partial Class fOptions
     Friend WithEvents rbPattern As System.Windows.Forms.RadioButton
     Friend WithEvents rbPromptName As System.Windows.Forms.RadioButton
     Friend WithEvents nDigits As System.Windows.Forms.NumericUpDown
-    Friend WithEvents ec As LANVIREX.EasyScreenshot_NET.EventControl
+    Friend WithEvents ec As LANVIREX.EventControl
     Friend WithEvents cbEdit As System.Windows.Forms.CheckBox
     Friend WithEvents tsTabs As System.Windows.Forms.ToolStrip
     Friend WithEvents tsbPrep As System.Windows.Forms.ToolStripButton

@@ -124,7 +124,7 @@ Public Class Clipboard
     End Property
 
     Public Function CustomAutoUpdateCheck() As IPlugin.UpdateCheckResult Implements IPlugin.CustomAutoUpdateCheck
-        Return IPlugin.UpdateCheckResult.UseDefaultCheck
+        Return IPlugin.UpdateCheckResult.NotAvailable
     End Function
 
     Public Function CustomAutoUpdateDownload() As IPlugin.UpdateResult Implements IPlugin.CustomAutoUpdateDownload
@@ -133,7 +133,7 @@ Public Class Clipboard
 
     ReadOnly Property UpdateType() As IPlugin.UpdateTypes Implements IPlugin.UpdateType
         Get
-            Return IPlugin.UpdateTypes.Silent
+            Return IPlugin.UpdateTypes.Manifest
         End Get
     End Property
 

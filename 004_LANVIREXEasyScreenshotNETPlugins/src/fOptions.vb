@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Net
-Imports LANVIREX.EasyScreenshot_NET.PluginInterface
+Imports LANVIREX.EasyScreenshot_NET.Plugins
 
 Public Class fOptions
     Private _host As IHost

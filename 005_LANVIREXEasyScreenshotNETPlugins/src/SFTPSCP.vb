@@ -40,47 +40,47 @@ Public Class SFTPSCP
         bwUpload.WorkerSupportsCancellation = True
     End Sub
 
-    Public Sub Bind(ByVal h As EasyScreenshot_NET.IHost) Implements EasyScreenshot_NET.IPlugin.Bind
+    Public Sub Bind(ByVal h As EasyScreenshot_NET.Plugins.IHost) Implements EasyScreenshot_NET.Plugins.IPlugin.Bind
         _host = h
     End Sub
 
-    Public ReadOnly Property Icon() As System.Drawing.Image Implements EasyScreenshot_NET.IPlugin.Icon
+    Public ReadOnly Property Icon() As System.Drawing.Image Implements EasyScreenshot_NET.Plugins.IPlugin.Icon
         Get
             Return System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName).ToBitmap
         End Get
     End Property
 
-    Public ReadOnly Property Name() As String Implements EasyScreenshot_NET.IPlugin.Name
+    Public ReadOnly Property Name() As String Implements EasyScreenshot_NET.Plugins.IPlugin.Name
         Get
             Return fvi.FileDescription
         End Get
     End Property
 
-    Public ReadOnly Property Version() As System.Version Implements EasyScreenshot_NET.IPlugin.Version
+    Public ReadOnly Property Version() As System.Version Implements EasyScreenshot_NET.Plugins.IPlugin.Version
         Get
             Return New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart)
         End Get
     End Property
 
-    Public ReadOnly Property Description() As String Implements EasyScreenshot_NET.IPlugin.Description
+    Public ReadOnly Property Description() As String Implements EasyScreenshot_NET.Plugins.IPlugin.Description
         Get
             Return fvi.Comments
         End Get
     End Property
 
-    Public ReadOnly Property HasOptions() As Boolean Implements EasyScreenshot_NET.IPlugin.HasOptions
+    Public ReadOnly Property HasOptions() As Boolean Implements EasyScreenshot_NET.Plugins.IPlugin.HasOptions
         Get
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property DefaultOptions() As String Implements EasyScreenshot_NET.IPlugin.DefaultOptions
+    Public ReadOnly Property DefaultOptions() As String Implements EasyScreenshot_NET.Plugins.IPlugin.DefaultOptions
         Get
             Return My.Resources.defaults
         End Get
     End Property
 
-    Public Sub ProcessImage(ByVal filename As String, ByVal image As System.Drawing.Image, ByVal data As System.IO.MemoryStream) Implements EasyScreenshot_NET.IPlugin.ProcessImage
+    Public Sub ProcessImage(ByVal filename As String, ByVal image As System.Drawing.Image, ByVal data As System.IO.MemoryStream) Implements EasyScreenshot_NET.Plugins.IPlugin.ProcessImage
         ' DoWork reads the file name from index 0 and the stream from index 1. The caller is
         ' blocked, polling every 100 ms, until the upload ends.
         bwUpload.RunWorkerAsync(New Object() {filename, data})
@@ -109,7 +109,7 @@ Public Class SFTPSCP
             Catch ex As Exception
                 ' Each failed attempt is reported. Its handlers are then detached, so the old
                 ' client sends no more reports into the next attempt.
-                _host.UploadReport(IHost.States.Aborted, "Error Uploading Image", ex.Message, -1, True)
+                _host.UploadReport(IHost.States.Error, "Error Uploading Image", ex.Message, -1, True)
                 If Not ssh Is Nothing Then
                     RemoveHandler ssh.OnTransferStart, AddressOf ssh_OnTransferStart
                     RemoveHandler ssh.OnTransferProgress, AddressOf ssh_OnTransferProgress
@@ -160,7 +160,7 @@ Public Class SFTPSCP
         ' Cancellation is checked after the connect and before any data is sent. Canceled is
         ' reported only if a handler has not already reported it.
         If bwUpload.CancellationPending Then
-            If args.Cancel = False Then _host.UploadReport(IHost.States.Canceled, "Image Upload Aborted", "", -1, True)
+            If args.Cancel = False Then _host.UploadReport(IHost.States.Abort, "Image Upload Aborted", "", -1, True)
             args.Cancel = True
             ssh.Close()
             RemoveHandler ssh.OnTransferStart, AddressOf ssh_OnTransferStart
@@ -199,7 +199,7 @@ Public Class SFTPSCP
         If bwUpload.CancellationPending Then
             If args.Cancel = False Then
                 ssh.Cancel()
-                _host.UploadReport(IHost.States.Canceled, "Image Upload Aborted", "", -1, True)
+                _host.UploadReport(IHost.States.Abort, "Image Upload Aborted", "", -1, True)
             End If
             args.Cancel = True
             Exit Sub
@@ -212,7 +212,7 @@ Public Class SFTPSCP
         If bwUpload.CancellationPending Then
             If args.Cancel = False Then
                 ssh.Cancel()
-                _host.UploadReport(IHost.States.Canceled, "Image Upload Aborted", "", -1, True)
+                _host.UploadReport(IHost.States.Abort, "Image Upload Aborted", "", -1, True)
             End If
             args.Cancel = True
             Exit Sub
@@ -223,35 +223,35 @@ Public Class SFTPSCP
     Private Sub ssh_OnTransferEnd(ByVal src As String, ByVal dst As String, ByVal transferredBytes As Integer, ByVal totalBytes As Integer, ByVal message As String)
         ' No Completed report is sent once a cancel has been asked for.
         If bwUpload.CancellationPending Then Exit Sub
-        _host.UploadReport(IHost.States.Completed, "Image Uploaded", u.ToString, 1, True)
+        _host.UploadReport(IHost.States.Success, "Image Uploaded", u.ToString, 1, True)
     End Sub
 
-    Public Sub ShowOptions() Implements EasyScreenshot_NET.IPlugin.ShowOptions
+    Public Sub ShowOptions() Implements EasyScreenshot_NET.Plugins.IPlugin.ShowOptions
         Dim o As fOptions = New fOptions(_host)
         o.ShowDialog()
     End Sub
 
-    Public Sub AbortUpload() Implements EasyScreenshot_NET.IPlugin.AbortUpload
+    Public Sub AbortUpload() Implements EasyScreenshot_NET.Plugins.IPlugin.AbortUpload
         ' This only flags the request. It takes effect at the next check after connecting or
         ' at the next transfer event.
         bwUpload.CancelAsync()
     End Sub
 
-    Public ReadOnly Property AutoUpdateManifest() As System.Uri Implements EasyScreenshot_NET.IPlugin.AutoUpdateManifest
+    Public ReadOnly Property AutoUpdateManifest() As System.Uri Implements EasyScreenshot_NET.Plugins.IPlugin.AutoUpdateManifest
         Get
             Return New Uri("http://www.lanvirex.net/update/esn_sftpscp.xml")
         End Get
     End Property
 
-    Public Function CustomAutoUpdateCheck() As EasyScreenshot_NET.IPlugin.UpdateCheckResult Implements EasyScreenshot_NET.IPlugin.CustomAutoUpdateCheck
-        Return IPlugin.UpdateCheckResult.None
+    Public Function CustomAutoUpdateCheck() As EasyScreenshot_NET.Plugins.IPlugin.UpdateCheckResult Implements EasyScreenshot_NET.Plugins.IPlugin.CustomAutoUpdateCheck
+        Return IPlugin.UpdateCheckResult.NotAvailable
     End Function
 
-    Public Function CustomAutoUpdateDownload() As EasyScreenshot_NET.IPlugin.UpdateResult Implements EasyScreenshot_NET.IPlugin.CustomAutoUpdateDownload
-        Return IPlugin.UpdateResult.None
+    Public Function CustomAutoUpdateDownload() As EasyScreenshot_NET.Plugins.IPlugin.UpdateResult Implements EasyScreenshot_NET.Plugins.IPlugin.CustomAutoUpdateDownload
+        Return IPlugin.UpdateResult.Failure
     End Function
 
-    Public ReadOnly Property UpdateType() As EasyScreenshot_NET.IPlugin.UpdateTypes Implements EasyScreenshot_NET.IPlugin.UpdateType
+    Public ReadOnly Property UpdateType() As EasyScreenshot_NET.Plugins.IPlugin.UpdateTypes Implements EasyScreenshot_NET.Plugins.IPlugin.UpdateType
         Get
             Return IPlugin.UpdateTypes.Manifest
         End Get

@@ -109,7 +109,7 @@ Public Class fOptions
             End If
 
             '/* Get and use passkey/authkey if necessary */
-            file = ""
+            file = tbPasskey.Text
             If file <> "" Then
                 X.AddIdentityFile(IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), file))
             End If

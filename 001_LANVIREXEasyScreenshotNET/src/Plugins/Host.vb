@@ -110,8 +110,8 @@ Public Class Host
 
 
     ''' <summary>
-    ''' Unlike ComplexNotify, progress here is already on the 0 to 1e9 scale. For example, 250000000
-    ''' shows as 25% and goes straight to the bar.
+    ''' As in ComplexNotify, progress is a fraction from 0 to 1. For example, 0.25 shows as 25% and
+    ''' sets the bar to 250000000 of 1e9.
     ''' </summary>
     Public Sub UploadReport(ByVal state As IHost.States, ByVal title As String, ByVal body As String, ByVal progress As Double, ByVal close As Boolean) Implements IHost.UploadReport
         ' Plugins may report from worker threads, so the call is re-run on the thread that owns
@@ -123,12 +123,12 @@ Public Class Host
         If CBool(MyOptions("UseBalloons")) Then
             Dim bi As ToolTipIcon = ToolTipIcon.Info
             Select Case state
-                Case IHost.States.Failed
+                Case IHost.States.Error
                     bi = ToolTipIcon.Error
-                Case IHost.States.Aborted
+                Case IHost.States.Abort
                     bi = ToolTipIcon.Warning
                 Case IHost.States.Uploading
-                    title &= " (" & Math.Round(CDec(progress) / 1000000000 * 100).ToString & "%)"
+                    title &= " (" & Math.Round(CDec(progress) * 100).ToString & "%)"
             End Select
             If body Is Nothing OrElse body = "" Then body = " "
             niIcon.ShowBalloonTip(CInt(MyOptions("NotificationShowTime")), title, body, bi)
@@ -157,7 +157,7 @@ Public Class Host
             Select Case state
                 ' Only Start and Failed call Show. The other states change the popup already on
                 ' screen.
-                Case IHost.States.Start
+                Case IHost.States.Connecting
                     With n
                         ucu = New ucUpload
                         .ExtraControl = ucu
@@ -169,7 +169,7 @@ Public Class Host
                         .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.world, 4)
                         .Show()
                     End With
-                Case IHost.States.Aborted
+                Case IHost.States.Abort
                     ' The handler is detached before the control is dropped, so a late cancel
                     ' click cannot reach AbortUpload.
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
@@ -177,7 +177,7 @@ Public Class Host
                         .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.cross, 4)
                         .ExtraControl = Nothing
                     End With
-                Case IHost.States.Failed
+                Case IHost.States.Error
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
                     With n
                         .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.exclamation, 4)
@@ -186,9 +186,9 @@ Public Class Host
                     End With
                 Case IHost.States.Uploading
                     With n
-                        If ucu IsNot Nothing Then ucu.Value = CInt(progress)
+                        If ucu IsNot Nothing Then ucu.Value = CInt(progress * 1000000000)
                     End With
-                Case IHost.States.Complete
+                Case IHost.States.Success
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
                     With n
                         .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.tick, 4)

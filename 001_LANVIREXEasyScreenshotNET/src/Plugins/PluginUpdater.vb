@@ -37,6 +37,14 @@ Partial Public Class PluginUpdater
         DoSingle()
     End Sub
 
+    ''' <summary>
+    ''' Ends the run and raises Complete.
+    ''' </summary>
+    Private Sub Done()
+        _pluginstoupdate.Clear()
+        RaiseEvent Complete(Me, EventArgs.Empty)
+    End Sub
+
     Public Sub Abort()
         If MyPluginUpdate.IsUpdating Then MyPluginUpdate.Abort()
         If bwPlugin.IsBusy Then bwPlugin.CancelAsync()
@@ -60,14 +68,14 @@ Partial Public Class PluginUpdater
         End If
         Dim p As IPlugin = _pluginstoupdate.Dequeue
         If Not MyPlugins.Contains(p) Then DoSingle() : Return
-        If p.UpdateType = IPlugin.UpdateTypes.DontCheck Then DoSingle() : Return
+        If p.UpdateType = IPlugin.UpdateTypes.None Then DoSingle() : Return
         Dim lp As String
         Dim uri As New System.Uri(p.GetType.Assembly.CodeBase)
         lp = uri.LocalPath
         Dim fi As New IO.FileInfo(lp)
         ' Plugins that check and download themselves run on the background worker. All others use
         ' the manifest at AutoUpdateManifest.
-        If p.UpdateType = IPlugin.UpdateTypes.CustomCheckCustomDownload Then
+        If p.UpdateType = IPlugin.UpdateTypes.Custom Then
             With bwPlugin
                 .WorkerReportsProgress = True
                 .WorkerSupportsCancellation = False
@@ -163,10 +171,10 @@ Partial Public Class PluginUpdater
         Dim fi As New IO.FileInfo(lp)
         Dim res As IPlugin.UpdateCheckResult = p.CustomAutoUpdateCheck
         Select Case res
-            Case IPlugin.UpdateCheckResult.NoUpdates, IPlugin.UpdateCheckResult.CheckFailed
+            Case IPlugin.UpdateCheckResult.NotAvailable, IPlugin.UpdateCheckResult.Error
                 bwPlugin.ReportProgress(0)
                 Return
-            Case IPlugin.UpdateCheckResult.LoadFailed
+            Case IPlugin.UpdateCheckResult.UserAbort
                 bwPlugin.ReportProgress(-1)
                 Return
         End Select
@@ -178,7 +186,7 @@ Partial Public Class PluginUpdater
         End Try
         Dim dres As IPlugin.UpdateResult = p.CustomAutoUpdateDownload
         Select Case dres
-            Case IPlugin.UpdateResult.Complete
+            Case IPlugin.UpdateResult.Success
                 Try
                     ' If the download wrote a new file here, File.Move throws because the target
                     ' exists, and the old copy stays as .deleteme for cleanup. Otherwise the old
@@ -187,7 +195,7 @@ Partial Public Class PluginUpdater
                 Catch
                 End Try
                 bwPlugin.ReportProgress(0)
-            Case IPlugin.UpdateResult.Failed
+            Case IPlugin.UpdateResult.Failure
                 Try
                     IO.File.Move(lp & ".deleteme", lp)
                 Catch
