@@ -205,15 +205,21 @@ Window GetAncestor(Window hwnd, unsigned int flags)
     return !ok ? 0 : flags == 1 ? parent : hwnd;
 }
 
-/* The window with the keyboard focus, or none while the focus follows the pointer. */
+/* The window with the keyboard focus; while the focus follows the pointer (PointerRoot), the
+ * top-level window under the pointer. */
 Window GetForegroundWindow(void)
 {
     if (!enter()) return 0;
-    Window focus;
-    int revert;
+    Window focus, root, child = None;
+    int revert, rx, ry, x, y;
+    unsigned int mask;
     XGetInputFocus(dpy, &focus, &revert);
+    if (focus == PointerRoot) {
+        XQueryPointer(dpy, DefaultRootWindow(dpy), &root, &child, &rx, &ry, &x, &y, &mask);
+        focus = child;
+    }
     leave();
-    return focus == PointerRoot ? None : focus;
+    return focus;
 }
 
 static int window_rect(Window hwnd, RECT *rect, int screen)
