@@ -149,6 +149,8 @@ Public Class RecordingHost
 
     Public Options As New Dictionary(Of String, Object)
     Public Reports As New List(Of KeyValuePair(Of IHost.States, String))
+    ''' <summary>Called on every upload report, as a user's Cancel click would be.</summary>
+    Public OnUpload As Action(Of IHost.States)
 
     Public Sub New(ByVal plugin As IPlugin)
         For Each line As String In plugin.DefaultOptions.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
@@ -168,6 +170,7 @@ Public Class RecordingHost
         SyncLock Reports
             Reports.Add(New KeyValuePair(Of IHost.States, String)(state, body))
         End SyncLock
+        If OnUpload IsNot Nothing Then OnUpload(state)
     End Sub
 
     Public Property [Option](ByVal name As String) As Object Implements IHost.Option

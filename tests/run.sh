@@ -19,7 +19,7 @@ echo 'esn:esnpass' | chpasswd
 home=$(getent passwd esn | cut -d: -f6)
 rm -rf "$home/upload" && install -d -o esn "$home/upload" "$home/.ssh"
 ssh-keygen -q -t ed25519 -N '' -f "$work/hostkey"
-ssh-keygen -q -t rsa -b 2048 -m PEM -N '' -f "$work/userkey"
+ssh-keygen -q -t ed25519 -N '' -f "$work/userkey"
 install -o esn -m 600 "$work/userkey.pub" "$home/.ssh/authorized_keys"
 cat >"$work/sshd_config" <<CONF
 ListenAddress 127.0.0.1
@@ -36,7 +36,7 @@ mkdir -p /run/sshd
 
 export ESN_WORK=$work ESN_HOME=$home XDG_CONFIG_HOME=$work/config MONO_IOMAP=all
 export LD_LIBRARY_PATH=$root/stubs/user32 PATH=$root/stubs:$PATH
-xvfb-run -a -s "-screen 0 1280x800x24" mono testbin/nunit3-console.exe --inprocess --noresult --noheader testbin/Tests.dll
+xvfb-run -a -s "-screen 0 1280x800x24" mono testbin/nunit3-console.exe --inprocess --noresult --noheader "$@" testbin/Tests.dll
 rc=$?
 kill "$ftp" "$(cat "$work/sshd.pid")" 2>/dev/null
 exit $rc

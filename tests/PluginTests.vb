@@ -1,0 +1,245 @@
+Imports System.IO
+
+''' <summary>
+''' The three plugins, loaded from plugins/ and bound to the program's host, against the FTP and SSH
+''' servers that tests/run.sh starts on 127.0.0.1; their error paths through a recording host.
+''' </summary>
+Public Class PluginTests
+
+    Private Shared ReadOnly PngHeader() As Byte = {&H89, &H50, &H4E, &H47, &HD, &HA, &H1A, &HA}
+
+    <SetUp()> _
+    Public Sub Defaults()
+        Harness.SetOptions("ImageFormat", "PNG", "EditBeforeSave", False, "PromptForFilename", False, "UseBalloons", False, _
+            "NotificationShowTime", 300, "FilenamePattern", "~DATETIME~-~N~", "CopyURLToClipboard", False, "CopyFilenameToClipboard", False, _
+            "FTPServer", "127.0.0.1", "FTPPort", 2121, "FTPUsername", "esn", "FTPPassword", "esnpass", "FTPPath", "/", "UploadRetries", 0, "Timeout", 10, _
+            "SFTPServer", "127.0.0.1", "SFTPPort", 2222, "SFTPUsername", "esn", "SFTPPassword", "esnpass", "KeyFile", "", _
+            "SFTPPath", Path.Combine(Environment.GetEnvironmentVariable("ESN_HOME"), "upload"), "SFTPUploadRetries", 0)
+    End Sub
+
+    ''' <summary>Enables one loaded plugin for a capture of the desktop, and waits for the condition.</summary>
+    Private Function CaptureWith(ByVal plugin As String, ByVal done As Func(Of RecordingPlugin.Shot, Boolean)) As RecordingPlugin.Shot
+        Dim p As IPlugin = Harness.Plugin(plugin)
+        MyPlugins.Enabled(p) = True
+        Try
+            Dim shot = Harness.Capture(Program.Capture.Desktop)
+            Harness.WaitFor(Function() MyHost.CurrentPlugin Is Nothing, 30)
+            Assert.That(Harness.WaitFor(Function() done(shot), 30), plugin & " did not finish with " & shot.Name & ": " & Clipboard.GetText)
+            Return shot
+        Finally
+            MyPlugins.Enabled(p) = False
+        End Try
+    End Function
+
+    ''' <summary>A new instance of a loaded plugin, bound to a recording host.</summary>
+    Private Function Detached(ByVal plugin As String, ByRef host As RecordingHost) As IPlugin
+        Dim p As IPlugin = Activator.CreateInstance(Harness.Plugin(plugin).GetType)
+        host = New RecordingHost(p)
+        Return p
+    End Function
+
+    Private Function Data(ByVal size As Integer) As MemoryStream
+        Dim b(size - 1) As Byte
+        Call New Random(1).NextBytes(b)
+        Return New MemoryStream(b)
+    End Function
+
+#Region "Clipboard"
+
+    <Test()> _
+    Public Sub ClipboardPluginCopiesTheFileNameAndThePngData()
+        Harness.SetOptions("CopyImageToClipboard", True, "CopyFilenameToClipboard", True, "Path", "/shots/")
+        Clipboard.SetText("before")
+        Dim shot = CaptureWith("Clipboard", Function(s) Clipboard.GetText = "/shots/" & s.Name)
+        Dim png As MemoryStream = Clipboard.GetData("PNG")
+        Assert.That(png.ToArray, [Is].EqualTo(shot.Data))
+        Assert.That(png.ToArray.Take(8).ToArray, [Is].EqualTo(PngHeader))
+    End Sub
+
+    <Test()> _
+    Public Sub ClipboardUrlChoiceWinsOverTheFileName()
+        Harness.SetOptions("CopyImageToClipboard", False, "CopyFilenameToClipboard", True, "CopyURLToClipboard", True, _
+            "Path", "/shots/", "HTTPPath", "http://img.example/")
+        Clipboard.SetText("before")
+        CaptureWith("Clipboard", Function(s) Clipboard.GetText = "http://img.example/" & s.Name)
+    End Sub
+
+    <Test()> _
+    Public Sub ClipboardOptionsDialogLoadsAndStoresThroughTheHost()
+        Harness.SetOptions("HTTPPath", "http://a.example/", "CopyURLToClipboard", True)
+        Dim f As Form = Reflect.PluginForm(Harness.Plugin("Clipboard"), MyHost)
+        Reflect.Invoke(f, "Revert")
+        f.Show()
+        Dim ok As Button = Reflect.Member(f, "bOK")
+        Dim http As TextBox = Reflect.Member(f, "tbHTTP")
+        Assert.That(http.Text, [Is].EqualTo("http://a.example/"))
+        Assert.That(ok.Enabled, [Is].False)
+        http.Text = "http://b.example/"
+        Assert.That(ok.Enabled)
+        ok.PerformClick()
+        Assert.That(MyOptions("HTTPPath"), [Is].EqualTo("http://b.example/"))
+        f.Dispose()
+    End Sub
+
+#End Region
+
+#Region "FTP"
+
+    <Test()> _
+    Public Sub FtpPluginUploadsEachCaptureToTheServer()
+        For i As Integer = 1 To 2
+            Dim shot = CaptureWith("FTP", Function(s) File.Exists(Path.Combine(Harness.Work, "ftp", s.Name)) AndAlso _
+                New FileInfo(Path.Combine(Harness.Work, "ftp", s.Name)).Length = s.Data.Length)
+            Assert.That(File.ReadAllBytes(Path.Combine(Harness.Work, "ftp", shot.Name)), [Is].EqualTo(shot.Data))
+        Next
+    End Sub
+
+    <Test()> _
+    Public Sub FtpWrongPasswordIsReportedOnEveryTry()
+        Dim host As RecordingHost = Nothing
+        Dim ftp As IPlugin = Detached("FTP", host)
+        host.Options("FTPServer") = "127.0.0.1"
+        host.Options("FTPPort") = 2121
+        host.Options("FTPUsername") = "esn"
+        host.Options("FTPPassword") = "wrong"
+        host.Options("UploadRetries") = 2
+        ftp.ProcessImage("never.png", Nothing, Data(100))
+        Assert.That(host.States.Where(Function(s) s = IHost.States.Error).Count, [Is].EqualTo(3))
+        Assert.That(host.States, Has.No.Member(IHost.States.Success))
+        Assert.That(File.Exists(Path.Combine(Harness.Work, "ftp", "never.png")), [Is].False)
+    End Sub
+
+    <Test()> _
+    Public Sub FtpCancelDuringUploadStopsIt()
+        Dim host As RecordingHost = Nothing
+        Dim ftp As IPlugin = Detached("FTP", host)
+        For Each o As String In New String() {"FTPServer", "FTPPort", "FTPUsername", "FTPPassword", "FTPPath"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UploadRetries") = 2
+        host.OnUpload = Sub(state) If state = IHost.States.Uploading Then ftp.AbortUpload()
+        ftp.ProcessImage("cancelled.png", Nothing, Data(1000000))
+        Assert.That(host.States, Has.Member(IHost.States.Abort).And.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
+    End Sub
+
+    <Test()> _
+    Public Sub FtpTestButtonCreatesAMissingFolder()
+        Dim host As RecordingHost = Nothing
+        Dim ftp As IPlugin = Detached("FTP", host)
+        For Each o As String In New String() {"FTPServer", "FTPPort", "FTPUsername", "FTPPassword", "UploadRetries", "Timeout"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("FTPPassive") = True
+        host.Options("FTPPath") = "/made-by-test"
+        Dim f As Form = Reflect.PluginForm(ftp, host)
+        Reflect.Invoke(f, "Revert")
+        Assert.That(Reflect.Invoke(f, "FTPTest"), [Is].True, "missing folder")
+        Assert.That(Directory.Exists(Path.Combine(Harness.Work, "ftp", "made-by-test")))
+        Assert.That(Reflect.Invoke(f, "FTPTest"), [Is].True, "existing folder")
+        f.Dispose()
+    End Sub
+
+#End Region
+
+#Region "SFTP/SCP"
+
+    <TestCase(False), TestCase(True)> _
+    Public Sub SftpAndScpUploadEachCapture(ByVal scp As Boolean)
+        Harness.SetOptions("UseSCP", scp)
+        For i As Integer = 1 To 2
+            Dim shot = CaptureWith("SFTPSCP", Function(s) File.Exists(Path.Combine(MyOptions("SFTPPath"), s.Name)) AndAlso _
+                New FileInfo(Path.Combine(MyOptions("SFTPPath"), s.Name)).Length = s.Data.Length)
+            Assert.That(File.ReadAllBytes(Path.Combine(MyOptions("SFTPPath"), shot.Name)), [Is].EqualTo(shot.Data))
+        Next
+    End Sub
+
+    ''' <summary>The user's key, copied into the program folder and named relative to it.</summary>
+    Private Function RelativeKey() As String
+        Dim dir As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "keys")
+        Directory.CreateDirectory(dir)
+        File.Copy(Path.Combine(Harness.Work, "userkey"), Path.Combine(dir, "id_ed25519"), True)
+        Return "keys/id_ed25519"
+    End Function
+
+    <TestCase(False), TestCase(True)> _
+    Public Sub KeyFileRelativeToTheProgramLogsInAndTheLinkNamesTheFile(ByVal scp As Boolean)
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPath", "SFTPUploadRetries"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UseSCP") = scp
+        host.Options("SFTPPassword") = ""
+        host.Options("KeyFile") = RelativeKey()
+        sftp.ProcessImage("keyed.png", Nothing, Data(1000))
+        Dim success = host.Reports.Where(Function(r) r.Key = IHost.States.Success).ToList
+        Assert.That(success.Count, [Is].EqualTo(1), String.Join(", ", host.Reports.Select(Function(r) r.Key & ": " & r.Value)))
+        Assert.That(success(0).Value, [Is].EqualTo(If(scp, "scp", "sftp") & "://127.0.0.1:2222" & CStr(MyOptions("SFTPPath")) & "/keyed.png"))
+        Assert.That(File.Exists(Path.Combine(MyOptions("SFTPPath"), "keyed.png")))
+    End Sub
+
+    <Test()> _
+    Public Sub SftpWrongPasswordIsReportedOnEveryTry()
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        host.Options("SFTPServer") = "127.0.0.1"
+        host.Options("SFTPPort") = 2222
+        host.Options("SFTPUsername") = "esn"
+        host.Options("SFTPPassword") = "wrong"
+        host.Options("SFTPUploadRetries") = 1
+        sftp.ProcessImage("never.png", Nothing, Data(100))
+        Assert.That(host.States.Where(Function(s) s = IHost.States.Error).Count, [Is].EqualTo(2))
+        Assert.That(host.States, Has.No.Member(IHost.States.Success))
+    End Sub
+
+    <Test()> _
+    Public Sub SftpCancelDuringUploadReportsTheAbort()
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UseSCP") = False
+        host.Options("SFTPUploadRetries") = 2
+        host.Options("KeyFile") = ""
+        host.OnUpload = Sub(state) If state = IHost.States.Uploading Then sftp.AbortUpload()
+        sftp.ProcessImage("cancelled.png", Nothing, Data(1000000))
+        Assert.That(host.States.Where(Function(s) s = IHost.States.Abort).Count, [Is].EqualTo(1))
+        Assert.That(host.States, Has.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
+    End Sub
+
+    <Test()> _
+    Public Sub SftpTestButtonPassesForAnExistingFolderAndWithOnlyAKey()
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UseSCP") = False
+        host.Options("KeyFile") = ""
+        Dim f As Form = Reflect.PluginForm(sftp, host)
+        Reflect.Invoke(f, "Revert")
+        Assert.That(Reflect.Invoke(f, "SFTPSCPTest"), [Is].True)
+        host.Options("SFTPPassword") = ""
+        host.Options("KeyFile") = RelativeKey()
+        host.Options("UseSCP") = True
+        Reflect.Invoke(f, "Revert")
+        Assert.That(Reflect.Invoke(f, "SFTPSCPTest"), [Is].True)
+        host.Options("KeyFile") = ""
+        Reflect.Invoke(f, "Revert")
+        Assert.That(Reflect.Invoke(f, "SFTPSCPTest"), [Is].False)
+        f.Dispose()
+    End Sub
+
+    <Test()> _
+    Public Sub BrowsedKeyPathIsMadeRelativeToTheProgram()
+        Dim host As RecordingHost = Nothing
+        Dim f As Form = Reflect.PluginForm(Detached("SFTPSCP", host), host)
+        Assert.That(Reflect.Invoke(f, "relativePath", New DirectoryInfo("/opt/esn/bin"), New FileInfo("/opt/esn/keys/id_ed25519")), _
+            [Is].EqualTo(".." & Path.DirectorySeparatorChar & "keys" & Path.DirectorySeparatorChar & "id_ed25519"))
+        Assert.That(Reflect.Invoke(f, "relativePath", New DirectoryInfo("/opt/esn"), New FileInfo("/opt/esn/id_ed25519")), [Is].EqualTo("id_ed25519"))
+        f.Dispose()
+    End Sub
+
+#End Region
+End Class
