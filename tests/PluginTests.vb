@@ -24,7 +24,7 @@ Public Class PluginTests
         Try
             Dim shot = Harness.Capture(Program.Capture.Desktop)
             Harness.WaitFor(Function() MyHost.CurrentPlugin Is Nothing, 30)
-            Assert.That(Harness.WaitFor(Function() done(shot), 30), plugin & " did not finish with " & shot.Name & ": " & Clipboard.GetText)
+            Assert.That(Harness.WaitFor(Function() done(shot), 30), plugin & " did not finish with " & shot.Name)
             Return shot
         Finally
             MyPlugins.Enabled(p) = False
@@ -46,14 +46,33 @@ Public Class PluginTests
 
 #Region "Clipboard"
 
+    ''' <summary>The clipboard's text as another program pastes it.</summary>
+    Private Function Pasted() As String
+        ' The program answers the paste on this thread, so it keeps handling messages meanwhile.
+        Using p As Process = Process.Start(New ProcessStartInfo("xclip", "-selection clipboard -o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            If Not Harness.WaitFor(Function() p.HasExited, 5) Then p.Kill()
+            Return p.StandardOutput.ReadToEnd
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The plugin as the program runs it, on an STA thread of its own; this thread waits without
+    ''' handling messages, since Mono's clipboard is not safe while two threads use it.
+    ''' </summary>
     <Test()> _
     Public Sub ClipboardPluginCopiesTheFileNameAndThePngData()
         Harness.SetOptions("CopyImageToClipboard", True, "CopyFilenameToClipboard", True, "Path", "/shots/")
-        Clipboard.SetText("before")
-        Dim shot = CaptureWith("Clipboard", Function(s) Clipboard.GetText = "/shots/" & s.Name)
-        Dim png As MemoryStream = Clipboard.GetData("PNG")
-        Assert.That(png.ToArray, [Is].EqualTo(shot.Data))
-        Assert.That(png.ToArray.Take(8).ToArray, [Is].EqualTo(PngHeader))
+        Dim ext As String = Nothing
+        Dim image As New Bitmap(64, 48)
+        Dim png() As Byte = Program.Encode(image, "PNG", ext)
+        Dim t As New Threading.Thread(Sub() Harness.Plugin("Clipboard").ProcessImage("clip.png", image, New MemoryStream(png)))
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.Start()
+        t.Join()
+        Assert.That(Pasted, [Is].EqualTo("/shots/clip.png"))
+        Dim data As MemoryStream = Clipboard.GetData("PNG")
+        Assert.That(data.ToArray, [Is].EqualTo(png))
+        Assert.That(png.Take(8).ToArray, [Is].EqualTo(PngHeader))
     End Sub
 
     <Test()> _
@@ -61,7 +80,7 @@ Public Class PluginTests
         Harness.SetOptions("CopyImageToClipboard", False, "CopyFilenameToClipboard", True, "CopyURLToClipboard", True, _
             "Path", "/shots/", "HTTPPath", "http://img.example/")
         Clipboard.SetText("before")
-        CaptureWith("Clipboard", Function(s) Clipboard.GetText = "http://img.example/" & s.Name)
+        CaptureWith("Clipboard", Function(s) Pasted() = "http://img.example/" & s.Name)
     End Sub
 
     <Test()> _
