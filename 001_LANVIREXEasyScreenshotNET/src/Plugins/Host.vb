@@ -155,7 +155,7 @@ Public Class Host
             End If
             Dim ucu As ucUpload = n.ExtraControl
             Select Case state
-                ' Only Start and Failed call Show. The other states change the popup already on
+                ' Only Connecting and Error call Show. The other states change the popup already on
                 ' screen.
                 Case IHost.States.Connecting
                     With n
@@ -196,7 +196,7 @@ Public Class Host
                     End With
             End Select
             ' Hides the form after the configured time and forgets it. A later report other than
-            ' Start then gets a popup with no progress control.
+            ' Connecting then gets a popup with no progress control.
             If close Then
                 n.Hide(CInt(MyOptions("NotificationShowTime")))
                 n = Nothing

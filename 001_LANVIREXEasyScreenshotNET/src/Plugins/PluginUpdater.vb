@@ -59,7 +59,7 @@ Partial Public Class PluginUpdater
 
     ''' <summary>
     ''' Handles the next plugin, or calls Done when the queue is empty. Plugins uninstalled since
-    ''' Update and those marked DontCheck are skipped by recursion, one level per skipped plugin.
+    ''' Update and those marked None are skipped by recursion, one level per skipped plugin.
     ''' </summary>
     Private Sub DoSingle()
         If _pluginstoupdate.Count = 0 Then
