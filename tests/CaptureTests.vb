@@ -81,6 +81,15 @@ Public Class CaptureTests
             Harness.WaitFor(Function() False, 1)
             Harness.Xdotool("mousemove 600 480 click 1")
             Assert.That(Harness.WaitFor(Function() Clipboard.GetText = "#1234FF (18, 52, 255)"), Clipboard.GetText)
+            ' An empty format copies nothing, and the program goes on.
+            Harness.SetOptions("ColorPickerFormat", "")
+            StartCapture(Program.Capture.ColorPicker, False)
+            Harness.WaitFor(Function() Application.OpenForms.OfType(Of AreaSelect).Any(Function(s) s.Visible))
+            Harness.WaitFor(Function() False, 1)
+            Harness.Xdotool("mousemove 600 480 click 1")
+            Assert.That(Harness.WaitFor(Function() Not Application.OpenForms.OfType(Of AreaSelect).Any), "the picker stays open")
+            Assert.That(Clipboard.GetText, [Is].EqualTo("#1234FF (18, 52, 255)"))
+            Harness.Capture(Program.Capture.Desktop)
         End Using
     End Sub
 
@@ -131,5 +140,27 @@ Public Class CaptureTests
     <Test()> _
     Public Sub ColorTextFillsHexAndDecimalTokens()
         Assert.That(Program.ColorText("#RRGGBB (r, g, b)", Color.FromArgb(255, 16, 1)), [Is].EqualTo("#FF1001 (255, 16, 1)"))
+        Assert.That(Program.ColorText("#RRGGBB (r, g, b)", Color.FromArgb(171, 188, 18)), [Is].EqualTo("#ABBC12 (171, 188, 18)"))
+    End Sub
+
+    ''' <summary>
+    ''' A capture taken while the plugins still work on the one before waits for them, and the UI
+    ''' does not wait.
+    ''' </summary>
+    <Test()> _
+    Public Sub CapturesReachThePluginsOneAfterAnother()
+        Harness.SetOptions("FilenamePattern", "~N~", "CountPadding", 6)
+        Dim before As Integer = Harness.Recorder.Shots.Count
+        Harness.Recorder.Delay = 1000
+        Try
+            StartCapture(Program.Capture.Desktop, False)
+            StartCapture(Program.Capture.Desktop, False)
+            Assert.That(Harness.Recorder.Shots.Count, [Is].EqualTo(before))
+            Assert.That(Harness.WaitFor(Function() Harness.Recorder.Shots.Count = before + 2), "a capture was lost")
+        Finally
+            Harness.Recorder.Delay = 0
+        End Try
+        Assert.That(Harness.Recorder.Overlaps, [Is].EqualTo(0))
+        Assert.That(Harness.Recorder.Shots(before).Name, [Is].LessThan(Harness.Recorder.Shots(before + 1).Name))
     End Sub
 End Class

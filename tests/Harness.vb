@@ -77,11 +77,19 @@ Public Class RecordingPlugin
 
     Public Shots As New List(Of Shot)
     Public Aborts As Integer
+    ''' <summary>Milliseconds each image takes, as a slow upload would.</summary>
+    Public Delay As Integer
+    ''' <summary>Images that came while another was still being processed.</summary>
+    Public Overlaps As Integer
+    Private running As Integer
 
     Public Sub ProcessImage(ByVal filename As String, ByVal image As Image, ByVal data As MemoryStream) Implements IPlugin.ProcessImage
+        If Interlocked.Increment(running) > 1 Then Interlocked.Increment(Overlaps)
+        Thread.Sleep(Delay)
         SyncLock Shots
             Shots.Add(New Shot With {.Name = filename, .Image = New Bitmap(image), .Data = data.ToArray})
         End SyncLock
+        Interlocked.Decrement(running)
     End Sub
 
     Public Sub AbortUpload() Implements IPlugin.AbortUpload

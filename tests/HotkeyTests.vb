@@ -67,7 +67,9 @@ Public Class HotkeyTests
         Assert.That(Harness.WaitFor(Function() f.pHotkeys.Visible), "the Hotkeys tab stays hidden")
         f.lvHotkeys.Items(Hotkey.ClientNow).Selected = True
         Assert.That(Harness.WaitFor(Function() f.cbKey.Enabled), "the row's key box stays off")
+        Assert.That(f.bApply.Enabled, [Is].False)
         Reflect.Invoke(f, "cbKey_KeyDown", f.cbKey, New KeyEventArgs(Keys.S Or Keys.Control Or Keys.Alt))
+        Assert.That(f.bOK.Enabled AndAlso f.bApply.Enabled, "the typed hotkey can't be applied")
         Dim cell As ListViewItem.ListViewSubItem = f.lvHotkeys.Items(Hotkey.ClientNow).SubItems(1)
         Assert.That(cell.Text, [Is].EqualTo("Ctrl + Alt + S"))
         Assert.That(f.cbCtrl.Checked AndAlso f.cbAlt.Checked AndAlso Not f.cbShift.Checked AndAlso Not f.cbWin.Checked)

@@ -64,6 +64,7 @@ Public Module Program
     Private selector As AreaSelect
     Private screenImage As Bitmap
     Private lastArea As Rectangle
+    Private outputThread As Thread
 
     Public Sub Main()
         Application.EnableVisualStyles()
@@ -249,7 +250,12 @@ Public Module Program
         End If
         Select Case mode
             Case Capture.Clipboard
-                Dim img As Image = Clipboard.GetImage
+                Dim img As Image = Nothing
+                Try
+                    img = Clipboard.GetImage
+                Catch ex As Exception
+                    ' Mono's X11 clipboard fails on another program's image; that counts as none.
+                End Try
                 If img Is Nothing Then
                     Notify("Capture Clipboard", "The clipboard holds no image.", Nothing, ToolTipIcon.Warning)
                 Else
@@ -330,7 +336,8 @@ Public Module Program
             Case Capture.ColorPicker
                 If vs.Contains(area.Location) Then
                     Dim c As Color = screenImage.GetPixel(area.X - vs.X, area.Y - vs.Y)
-                    Clipboard.SetText(ColorText(CStr(MyOptions("ColorPickerFormat")), c))
+                    Dim text As String = ColorText(CStr(MyOptions("ColorPickerFormat")), c)
+                    If text <> "" Then Clipboard.SetText(text)
                 End If
                 EndScreenshotOrRepeat()
                 Exit Sub
@@ -383,8 +390,10 @@ Public Module Program
     ''' The Color Picker text: RR, GG and BB become the hex values, r, g and b the decimal ones.
     ''' </summary>
     Public Function ColorText(ByVal format As String, ByVal c As Color) As String
-        Return format.Replace("RR", c.R.ToString("X2")).Replace("GG", c.G.ToString("X2")).Replace("BB", c.B.ToString("X2")) _
-            .Replace("r", c.R.ToString).Replace("g", c.G.ToString).Replace("b", c.B.ToString)
+        Dim values As New Dictionary(Of String, String) From {{"RR", c.R.ToString("X2")}, {"GG", c.G.ToString("X2")}, _
+            {"BB", c.B.ToString("X2")}, {"r", c.R.ToString}, {"g", c.G.ToString}, {"b", c.B.ToString}}
+        ' One pass from left to right, so a value already written is never read as a token again.
+        Return Text.RegularExpressions.Regex.Replace(format, "RR|GG|BB|[rgb]", Function(m) values(m.Value))
     End Function
 
     ''' <summary>
@@ -405,7 +414,7 @@ Public Module Program
 
     ''' <summary>
     ''' Edits, encodes and names the image, counts it, and hands it to each enabled plugin in the
-    ''' user's order on an STA thread of its own.
+    ''' user's order on an STA thread of its own, once the captures before it are through.
     ''' </summary>
     Private Sub Output(ByVal img As Image)
         If MyOptions.GetBoolean("EditBeforeSave") Then img = Edit(img)
@@ -422,9 +431,14 @@ Public Module Program
         MyOptions("Count") = count
         MyOptionsForm.RefreshCount()
         MyUpdate.IAmBusy()
-        Dim t As New Thread(Sub() RunPlugins(name, img, data))
-        t.SetApartmentState(ApartmentState.STA)
-        t.Start()
+        Dim previous As Thread = outputThread
+        outputThread = New Thread(Sub()
+                                      If previous IsNot Nothing Then previous.Join()
+                                      previous = Nothing
+                                      RunPlugins(name, img, data)
+                                  End Sub)
+        outputThread.SetApartmentState(ApartmentState.STA)
+        outputThread.Start()
     End Sub
 
     Private Sub RunPlugins(ByVal name As String, ByVal img As Image, ByVal data() As Byte)
@@ -490,17 +504,23 @@ Public Module Program
     Private Function Edit(ByVal img As Image) As Image
         Dim file As String = Path.Combine(Path.GetTempPath, "EasyScreenshot.NET edit.png")
         img.Save(file, ImageFormat.Png)
-        Dim p As Process
-        Try
-            p = Process.Start(file)
-        Catch ex As ComponentModel.Win32Exception
-            ' Mono cannot open a document by itself; Linux opens it through xdg-open.
-            p = Process.Start("xdg-open", """" & file & """")
-        End Try
+        Dim p As Process = Open(file)
         If p IsNot Nothing Then p.WaitForExit()
         Using fs As New FileStream(file, FileMode.Open, FileAccess.Read)
             Return New Bitmap(Image.FromStream(fs))
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Opens a document or link with the system's default program.
+    ''' </summary>
+    Public Function Open(ByVal target As String) As Process
+        Try
+            Return Process.Start(target)
+        Catch ex As ComponentModel.Win32Exception
+            ' Mono cannot open a document by itself; Linux opens it through xdg-open.
+            Return Process.Start("xdg-open", """" & target & """")
+        End Try
     End Function
 
 #End Region

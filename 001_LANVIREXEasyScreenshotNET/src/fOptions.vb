@@ -89,7 +89,7 @@ Public Class fOptions
     Private Sub llURL_LinkClicked(ByVal sender As Object, _
                                   ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llURL.LinkClicked
         ' The link text is opened with the shell's default handler.
-        Diagnostics.Process.Start(CType(sender, LinkLabel).Text)
+        Program.Open(CType(sender, LinkLabel).Text)
     End Sub
 
     Public Sub RefreshPlugins()
@@ -540,6 +540,7 @@ Public Class fOptions
         lvsi.Tag(1) = Key
 
         DisplayHotkey(lvsi)
+        ItemChanged()
         ' Both flags are set so the combo does not also jump to an item by the typed letter.
         e.Handled = True
         e.SuppressKeyPress = True
