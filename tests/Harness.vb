@@ -159,6 +159,8 @@ Public Class RecordingHost
     Public Reports As New List(Of KeyValuePair(Of IHost.States, String))
     ''' <summary>Called on every upload report, as a user's Cancel click would be.</summary>
     Public OnUpload As Action(Of IHost.States)
+    ''' <summary>The progress of the last report.</summary>
+    Public Progress As Double
 
     Public Sub New(ByVal plugin As IPlugin)
         For Each line As String In plugin.DefaultOptions.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
@@ -178,6 +180,7 @@ Public Class RecordingHost
         SyncLock Reports
             Reports.Add(New KeyValuePair(Of IHost.States, String)(state, body))
         End SyncLock
+        Me.Progress = progress
         If OnUpload IsNot Nothing Then OnUpload(state)
     End Sub
 

@@ -56,8 +56,8 @@ Public Class PluginTests
     End Function
 
     ''' <summary>
-    ''' The plugin as the program runs it, on an STA thread of its own; this thread waits without
-    ''' handling messages, since Mono's clipboard is not safe while two threads use it.
+    ''' The plugin as the program runs it, on an STA thread of its own, while this thread handles
+    ''' the program's messages.
     ''' </summary>
     <Test()> _
     Public Sub ClipboardPluginCopiesTheFileNameAndThePngData()
@@ -68,7 +68,7 @@ Public Class PluginTests
         Dim t As New Threading.Thread(Sub() Harness.Plugin("Clipboard").ProcessImage("clip.png", image, New MemoryStream(png)))
         t.SetApartmentState(Threading.ApartmentState.STA)
         t.Start()
-        t.Join()
+        Harness.WaitFor(Function() Not t.IsAlive)
         Assert.That(Pasted, [Is].EqualTo("/shots/clip.png"))
         Dim data As MemoryStream = Clipboard.GetData("PNG")
         Assert.That(data.ToArray, [Is].EqualTo(png))
@@ -128,16 +128,25 @@ Public Class PluginTests
         Assert.That(File.Exists(Path.Combine(Harness.Work, "ftp", "never.png")), [Is].False)
     End Sub
 
+    ''' <summary>
+    ''' Cancel pressed while the slow server (tests/run.sh, port 2122) still reads what was all
+    ''' written: the upload ends with the abort report.
+    ''' </summary>
     <Test()> _
-    Public Sub FtpCancelDuringUploadStopsIt()
+    Public Sub FtpCancelOnceAllIsWrittenStopsTheUpload()
         Dim host As RecordingHost = Nothing
         Dim ftp As IPlugin = Detached("FTP", host)
-        For Each o As String In New String() {"FTPServer", "FTPPort", "FTPUsername", "FTPPassword", "FTPPath"}
+        For Each o As String In New String() {"FTPServer", "FTPUsername", "FTPPassword", "FTPPath", "Timeout"}
             host.Options(o) = MyOptions(o)
         Next
+        host.Options("FTPPort") = 2122
         host.Options("UploadRetries") = 2
-        host.OnUpload = Sub(state) If state = IHost.States.Uploading Then ftp.AbortUpload()
-        ftp.ProcessImage("cancelled.png", Nothing, Data(1000000))
+        Dim upload As New Threading.Thread(Sub() ftp.ProcessImage("cancelled.png", Nothing, Data(400000)))
+        upload.Start()
+        Assert.That(Harness.WaitFor(Function() host.States.Count(Function(s) s = IHost.States.Uploading) = Math.Ceiling(400000 / 8192)), "not all was written")
+        Harness.WaitFor(Function() False, 1)
+        ftp.AbortUpload()
+        Assert.That(upload.Join(20000), "the upload goes on")
         Assert.That(host.States, Has.Member(IHost.States.Abort).And.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
     End Sub
 
@@ -227,6 +236,41 @@ Public Class PluginTests
         Assert.That(host.States, Has.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
     End Sub
 
+    ''' <summary>A Cancel once all is read, while the data is still on its way, ends the SCP upload.</summary>
+    <Test()> _
+    Public Sub ScpCancelOnceAllIsReadReportsTheAbort()
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UseSCP") = True
+        host.Options("KeyFile") = ""
+        host.OnUpload = Sub(state) If state = IHost.States.Uploading AndAlso host.Progress = 1 Then sftp.AbortUpload()
+        sftp.ProcessImage("late-cancel.png", Nothing, Data(100000))
+        Assert.That(host.States.Where(Function(s) s = IHost.States.Abort).Count, [Is].EqualTo(1))
+        Assert.That(host.States, Has.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
+    End Sub
+
+    ''' <summary>After an attempt that fails part way, the next one sends the whole image.</summary>
+    <Test()> _
+    Public Sub SftpRetrySendsTheWholeImage()
+        Dim host As RecordingHost = Nothing
+        Dim sftp As IPlugin = Detached("SFTPSCP", host)
+        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath"}
+            host.Options(o) = MyOptions(o)
+        Next
+        host.Options("UseSCP") = False
+        host.Options("KeyFile") = ""
+        host.Options("SFTPUploadRetries") = 1
+        Dim reports As Integer = 0
+        host.OnUpload = Sub(state) If state = IHost.States.Uploading AndAlso Threading.Interlocked.Increment(reports) = 3 Then Throw New IOException("connection dropped")
+        Dim image As MemoryStream = Data(300000)
+        sftp.ProcessImage("retried.png", Nothing, image)
+        Assert.That(host.States, Has.Member(IHost.States.Error).And.Member(IHost.States.Success))
+        Assert.That(File.ReadAllBytes(Path.Combine(MyOptions("SFTPPath"), "retried.png")), [Is].EqualTo(image.ToArray))
+    End Sub
+
     <Test()> _
     Public Sub SftpTestButtonPassesForAnExistingFolderAndWithOnlyAKey()
         Dim host As RecordingHost = Nothing
@@ -247,6 +291,10 @@ Public Class PluginTests
         host.Options("KeyFile") = ""
         Reflect.Invoke(f, "Revert")
         Assert.That(Reflect.Invoke(f, "SFTPSCPTest"), [Is].False)
+        host.Options("KeyFile") = RelativeKey()
+        host.Options("SFTPPath") = Path.Combine(MyOptions("SFTPPath"), "nope", "deeper")
+        Reflect.Invoke(f, "Revert")
+        Assert.That(Reflect.Invoke(f, "SFTPSCPTest"), [Is].False, "SCP, a folder that can't be made")
         f.Dispose()
     End Sub
 
@@ -257,6 +305,7 @@ Public Class PluginTests
         Assert.That(Reflect.Invoke(f, "relativePath", New DirectoryInfo("/opt/esn/bin"), New FileInfo("/opt/esn/keys/id_ed25519")), _
             [Is].EqualTo(".." & Path.DirectorySeparatorChar & "keys" & Path.DirectorySeparatorChar & "id_ed25519"))
         Assert.That(Reflect.Invoke(f, "relativePath", New DirectoryInfo("/opt/esn"), New FileInfo("/opt/esn/id_ed25519")), [Is].EqualTo("id_ed25519"))
+        Assert.That(Reflect.Invoke(f, "relativePath", New DirectoryInfo("/opt/esn"), New FileInfo("/home/user/.ssh/id_ed25519")), [Is].EqualTo("/home/user/.ssh/id_ed25519"))
         f.Dispose()
     End Sub
 

@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
-# Builds everything (the program folder in out/, the tests in testbin/), starts the FTP and SSH
-# servers that the plugin tests use on 127.0.0.1, and runs the tests under Xvfb. Needs root for
-# the SSH test user.
+# Builds everything (the program folder in out/, the tests in testbin/), starts the FTP servers (a
+# fast and a slow one) and the SSH server that the plugin tests use on 127.0.0.1, and runs the tests
+# under Xvfb. Needs root for the SSH test user.
 set -u
 cd "$(dirname "$0")/.."
 root=$PWD
@@ -13,6 +13,19 @@ chmod 755 "$work"
 mkdir -p "$work/ftp" "$work/config"
 /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$work/ftp" -u esn -P esnpass >"$work/ftp.log" 2>&1 &
 ftp=$!
+# The same user on a server that reads uploads at 30 kB/s, for a Cancel while it still reads.
+/usr/bin/python3 - "$work/ftp" <<'PY' >"$work/slowftp.log" 2>&1 &
+import sys
+from pyftpdlib.authorizers import DummyAuthorizer
+from pyftpdlib.handlers import FTPHandler, ThrottledDTPHandler
+from pyftpdlib.servers import FTPServer
+FTPHandler.authorizer = DummyAuthorizer()
+FTPHandler.authorizer.add_user("esn", "esnpass", sys.argv[1], perm="elradfmwMT")
+ThrottledDTPHandler.read_limit = 30 * 1024
+FTPHandler.dtp_handler = ThrottledDTPHandler
+FTPServer(("127.0.0.1", 2122), FTPHandler).serve_forever()
+PY
+slowftp=$!
 
 id esn >/dev/null 2>&1 || useradd -m -s /bin/sh esn
 echo 'esn:esnpass' | chpasswd
@@ -38,5 +51,5 @@ export ESN_WORK=$work ESN_HOME=$home XDG_CONFIG_HOME=$work/config MONO_IOMAP=all
 export LD_LIBRARY_PATH=$root/stubs/user32 PATH=$root/stubs:$PATH
 xvfb-run -a -s "-screen 0 1280x800x24" mono testbin/nunit3-console.exe --inprocess --noresult --noheader "$@" testbin/Tests.dll
 rc=$?
-kill "$ftp" "$(cat "$work/sshd.pid")" 2>/dev/null
+kill "$ftp" "$slowftp" "$(cat "$work/sshd.pid")" 2>/dev/null
 exit $rc

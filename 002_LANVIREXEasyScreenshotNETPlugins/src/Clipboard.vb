@@ -9,6 +9,11 @@ Public Class Clipboard
 
     Private fi As FileInfo
     Private fvi As FileVersionInfo
+    ''' <summary>
+    ''' The program's UI thread, which makes the plugins. The images come on a thread of their own,
+    ''' and Mono's clipboard is safe only on the thread that runs the message loop.
+    ''' </summary>
+    Private ui As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
 
     Public Sub New()
         ' CodeBase is a URI; LocalPath turns it into a file path for the version and icon lookups.
@@ -104,7 +109,7 @@ Public Class Clipboard
         ' Passing True keeps the data on the clipboard after this process exits. Any failure here
         ' is ignored and nothing is thrown to the host.
         Try
-            System.Windows.Forms.Clipboard.SetDataObject(dob, True)
+            ui.Send(Sub(state) System.Windows.Forms.Clipboard.SetDataObject(dob, True), Nothing)
         Catch
         End Try
     End Sub

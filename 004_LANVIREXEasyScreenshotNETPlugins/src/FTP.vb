@@ -115,7 +115,11 @@ Public Class FTP
     ''' </summary>
     Public Sub AbortUpload() Implements IPlugin.AbortUpload
         aborted = True
-        If req IsNot Nothing Then req.Abort()
+        Try
+            If req IsNot Nothing Then req.Abort()
+        Catch ex As WebException
+            ' Mono throws once all the data is written; the request is aborted all the same.
+        End Try
         _host.UploadReport(IHost.States.Abort, "Image Upload Aborted", "", -1, True)
     End Sub
 

@@ -184,6 +184,8 @@ Public Class SFTPSCP
             u = New UriBuilder(urlMethod, ssh.Host, ssh.Port, remoteFile).Uri
         End If
 
+        ' Each attempt sends the whole image, from the stream's start.
+        ms.Position = 0
         ssh.Put(ms, remoteFile)
         ssh.Close()
 

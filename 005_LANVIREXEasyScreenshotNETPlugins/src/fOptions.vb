@@ -228,6 +228,8 @@ Public Class fOptions
             'may also need to validate there _are_ no common elements
             'in the path
             'e.g. rel "c:\dir\file.txt" from "d:\whatever\the\user\typed\file.txt"
+            'Where the volume separator is the root slash itself, the absolute path stays whole.
+            If IO.Path.VolumeSeparatorChar = IO.Path.DirectorySeparatorChar Then Return abspath.FullName
             'Again: remove the VolumeSeparatorChar and
             'stuff the rest in dirNames
             Dim parts As String() = abspath.FullName.Split(IO.Path.VolumeSeparatorChar)

@@ -61,8 +61,8 @@ Public MustInherit Class SshTransferProtocolBase
     Public MustOverride Sub Close()
 
     ''' <summary>
-    ''' Sends the stream to the remote file, raising the transfer events; a Cancel from a handler
-    ''' ends the transfer early without an error.
+    ''' Sends the stream to the remote file, raising the transfer events, the last progress once the
+    ''' bytes have gone; a Cancel from a handler ends the transfer without an error or OnTransferEnd.
     ''' </summary>
     Public Sub Put(ByVal source As Stream, ByVal remotePath As String)
         cancelled = False
@@ -75,6 +75,9 @@ Public MustInherit Class SshTransferProtocolBase
         Catch ex As Exception When cancelled
             Exit Sub
         End Try
+        ' The bytes have gone only now; a Cancel asked meanwhile is seen here.
+        RaiseProgress(remotePath, ps.Transferred, total)
+        If cancelled Then Exit Sub
         RaiseEvent OnTransferEnd("", remotePath, ps.Transferred, total, "")
     End Sub
 
@@ -216,13 +219,14 @@ Public Class Scp
     End Sub
 
     ''' <summary>
-    ''' Raises jsch.SftpException with id 4 when mkdir fails, such as for an existing folder.
+    ''' Raises jsch.SftpException when mkdir fails: id 4 where the folder exists after all, else 2.
     ''' </summary>
     Public Overrides Sub Mkdir(ByVal path As String)
+        Dim quoted As String = "'" & path.Replace("'", "'\''") & "'"
         Using ssh As New SshClient(info)
             ssh.Connect()
-            Dim cmd As SshCommand = ssh.RunCommand("mkdir '" & path.Replace("'", "'\''") & "'")
-            If cmd.ExitStatus <> 0 Then Throw New jsch.SftpException(4, cmd.Error)
+            Dim cmd As SshCommand = ssh.RunCommand("mkdir " & quoted)
+            If cmd.ExitStatus <> 0 Then Throw New jsch.SftpException(If(ssh.RunCommand("test -d " & quoted).ExitStatus = 0, 4, 2), cmd.Error)
         End Using
     End Sub
 
