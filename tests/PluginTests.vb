@@ -31,10 +31,16 @@ Public Class PluginTests
         End Try
     End Function
 
-    ''' <summary>A new instance of a loaded plugin, bound to a recording host.</summary>
-    Private Function Detached(ByVal plugin As String, ByRef host As RecordingHost) As IPlugin
+    ''' <summary>
+    ''' A new instance of a loaded plugin, bound to a recording host that holds the named options of
+    ''' the program.
+    ''' </summary>
+    Private Function Detached(ByVal plugin As String, ByRef host As RecordingHost, ByVal ParamArray copied() As String) As IPlugin
         Dim p As IPlugin = Activator.CreateInstance(Harness.Plugin(plugin).GetType)
         host = New RecordingHost(p)
+        For Each o As String In copied
+            host.Options(o) = MyOptions(o)
+        Next
         Return p
     End Function
 
@@ -135,10 +141,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub FtpCancelOnceAllIsWrittenStopsTheUpload()
         Dim host As RecordingHost = Nothing
-        Dim ftp As IPlugin = Detached("FTP", host)
-        For Each o As String In New String() {"FTPServer", "FTPUsername", "FTPPassword", "FTPPath", "Timeout"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim ftp As IPlugin = Detached("FTP", host, "FTPServer", "FTPUsername", "FTPPassword", "FTPPath", "Timeout")
         host.Options("FTPPort") = 2122
         host.Options("UploadRetries") = 2
         Dim upload As New Threading.Thread(Sub() ftp.ProcessImage("cancelled.png", Nothing, Data(400000)))
@@ -153,10 +156,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub FtpTestButtonCreatesAMissingFolder()
         Dim host As RecordingHost = Nothing
-        Dim ftp As IPlugin = Detached("FTP", host)
-        For Each o As String In New String() {"FTPServer", "FTPPort", "FTPUsername", "FTPPassword", "UploadRetries", "Timeout"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim ftp As IPlugin = Detached("FTP", host, "FTPServer", "FTPPort", "FTPUsername", "FTPPassword", "UploadRetries", "Timeout")
         host.Options("FTPPassive") = True
         host.Options("FTPPath") = "/made-by-test"
         Dim f As Form = Reflect.PluginForm(ftp, host)
@@ -192,10 +192,7 @@ Public Class PluginTests
     <TestCase(False), TestCase(True)> _
     Public Sub KeyFileRelativeToTheProgramLogsInAndTheLinkNamesTheFile(ByVal scp As Boolean)
         Dim host As RecordingHost = Nothing
-        Dim sftp As IPlugin = Detached("SFTPSCP", host)
-        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPath", "SFTPUploadRetries"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim sftp As IPlugin = Detached("SFTPSCP", host, "SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPath", "SFTPUploadRetries")
         host.Options("UseSCP") = scp
         host.Options("SFTPPassword") = ""
         host.Options("KeyFile") = RelativeKey()
@@ -223,10 +220,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub SftpCancelDuringUploadReportsTheAbort()
         Dim host As RecordingHost = Nothing
-        Dim sftp As IPlugin = Detached("SFTPSCP", host)
-        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim sftp As IPlugin = Detached("SFTPSCP", host, "SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath")
         host.Options("UseSCP") = False
         host.Options("SFTPUploadRetries") = 2
         host.Options("KeyFile") = ""
@@ -240,10 +234,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub ScpCancelOnceAllIsReadReportsTheAbort()
         Dim host As RecordingHost = Nothing
-        Dim sftp As IPlugin = Detached("SFTPSCP", host)
-        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim sftp As IPlugin = Detached("SFTPSCP", host, "SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries")
         host.Options("UseSCP") = True
         host.Options("KeyFile") = ""
         host.OnUpload = Sub(state) If state = IHost.States.Uploading AndAlso host.Progress = 1 Then sftp.AbortUpload()
@@ -256,10 +247,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub SftpRetrySendsTheWholeImage()
         Dim host As RecordingHost = Nothing
-        Dim sftp As IPlugin = Detached("SFTPSCP", host)
-        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim sftp As IPlugin = Detached("SFTPSCP", host, "SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath")
         host.Options("UseSCP") = False
         host.Options("KeyFile") = ""
         host.Options("SFTPUploadRetries") = 1
@@ -274,10 +262,7 @@ Public Class PluginTests
     <Test()> _
     Public Sub SftpTestButtonPassesForAnExistingFolderAndWithOnlyAKey()
         Dim host As RecordingHost = Nothing
-        Dim sftp As IPlugin = Detached("SFTPSCP", host)
-        For Each o As String In New String() {"SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries"}
-            host.Options(o) = MyOptions(o)
-        Next
+        Dim sftp As IPlugin = Detached("SFTPSCP", host, "SFTPServer", "SFTPPort", "SFTPUsername", "SFTPPassword", "SFTPPath", "SFTPUploadRetries")
         host.Options("UseSCP") = False
         host.Options("KeyFile") = ""
         Dim f As Form = Reflect.PluginForm(sftp, host)
