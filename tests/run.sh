@@ -5,7 +5,7 @@
 set -u
 cd "$(dirname "$0")/.."
 root=$PWD
-gcc -shared -fPIC -O2 -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11 -lpthread || exit 1
+gcc -shared -fPIC -O2 -Wl,-z,nodelete -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11 -lpthread || exit 1
 dotnet build EasyScreenshot.slnx -nologo -v q || exit 1
 
 work=$(mktemp -d)

@@ -5,7 +5,8 @@
  * on the root window; when pressed, WM_HOTKEY reaches the registering window as Mono delivers a
  * posted message: a ClientMessage of the "_SWF_PostMessageAtom" atom with hwnd, message, wParam
  * and lParam. What X cannot do (PrintWindow, the PrintScreen key's clipboard image) fails as it
- * does on Windows. Built by .ci/run; Mono finds it through LD_LIBRARY_PATH.
+ * does on Windows. Built by .ci/run; Mono finds it through LD_LIBRARY_PATH. Linked with -z nodelete:
+ * Mono unloads it at exit while the hotkey listener thread may still be polling in its code.
  */
 #include <X11/Xlib.h>
 #include <X11/keysym.h>
