@@ -82,6 +82,9 @@ Public Class RecordingPlugin
     ''' <summary>Images that came while another was still being processed.</summary>
     Public Overlaps As Integer
     Private running As Integer
+    ''' <summary>Checks and downloads its own updates, each check taking Delay.</summary>
+    Public Custom As Boolean
+    Public Checks As Integer
 
     Public Sub ProcessImage(ByVal filename As String, ByVal image As Image, ByVal data As MemoryStream) Implements IPlugin.ProcessImage
         If Interlocked.Increment(running) > 1 Then Interlocked.Increment(Overlaps)
@@ -132,7 +135,7 @@ Public Class RecordingPlugin
     End Property
     Public ReadOnly Property UpdateType() As IPlugin.UpdateTypes Implements IPlugin.UpdateType
         Get
-            Return IPlugin.UpdateTypes.None
+            Return If(Custom, IPlugin.UpdateTypes.Custom, IPlugin.UpdateTypes.None)
         End Get
     End Property
     Public ReadOnly Property AutoUpdateManifest() As Uri Implements IPlugin.AutoUpdateManifest
@@ -141,10 +144,12 @@ Public Class RecordingPlugin
         End Get
     End Property
     Public Function CustomAutoUpdateCheck() As IPlugin.UpdateCheckResult Implements IPlugin.CustomAutoUpdateCheck
-        Return IPlugin.UpdateCheckResult.NotAvailable
+        Interlocked.Increment(Checks)
+        Thread.Sleep(Delay)
+        Return IPlugin.UpdateCheckResult.Available
     End Function
     Public Function CustomAutoUpdateDownload() As IPlugin.UpdateResult Implements IPlugin.CustomAutoUpdateDownload
-        Return IPlugin.UpdateResult.Failure
+        Return IPlugin.UpdateResult.Success
     End Function
 End Class
 

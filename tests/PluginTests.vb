@@ -153,6 +153,12 @@ Public Class PluginTests
         Assert.That(host.States, Has.Member(IHost.States.Abort).And.No.Member(IHost.States.Success).And.No.Member(IHost.States.Error))
     End Sub
 
+    ''' <summary>This machine's connections still open to the FTP server on port 2121.</summary>
+    Private Function OpenToFtp() As Integer
+        Return File.ReadAllLines("/proc/net/tcp").Skip(1).Select(Function(l) l.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)) _
+            .Count(Function(c) c(2).EndsWith(":0849") AndAlso c(3) = "01")
+    End Function
+
     <Test()> _
     Public Sub FtpTestButtonCreatesAMissingFolder()
         Dim host As RecordingHost = Nothing
@@ -161,9 +167,11 @@ Public Class PluginTests
         host.Options("FTPPath") = "/made-by-test"
         Dim f As Form = Reflect.PluginForm(ftp, host)
         Reflect.Invoke(f, "Revert")
+        Dim open As Integer = OpenToFtp()
         Assert.That(Reflect.Invoke(f, "FTPTest"), [Is].True, "missing folder")
         Assert.That(Directory.Exists(Path.Combine(Harness.Work, "ftp", "made-by-test")))
         Assert.That(Reflect.Invoke(f, "FTPTest"), [Is].True, "existing folder")
+        Assert.That(OpenToFtp(), [Is].LessThanOrEqualTo(open), "the Test left its connections open")
         f.Dispose()
     End Sub
 

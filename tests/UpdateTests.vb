@@ -109,6 +109,29 @@ Public Class UpdateTests
         Assert.That(File.Exists(dll & ".deleteme"), [Is].False)
     End Sub
 
+    ''' <summary>
+    ''' Two plugins that check and download themselves: the second starts once the first has ended,
+    ''' and an Abort during its check throws nothing.
+    ''' </summary>
+    <Test()> _
+    Public Sub CustomPluginUpdatesRunOneAfterAnother()
+        Dim second As New RecordingPlugin With {.Custom = True, .Delay = 1000}
+        MyPlugins.Add(second)
+        Harness.Recorder.Custom = True
+        Try
+            Dim done As Boolean = False
+            AddHandler MyPluginUpdate.Complete, Sub(s, e) done = True
+            MyPluginUpdate.Update()
+            Assert.That(Harness.WaitFor(Function() second.Checks = 1, 30), "the second plugin was not checked")
+            MyPluginUpdate.Abort()
+            Assert.That(Harness.WaitFor(Function() done, 30), "the plugin updates never completed")
+            Assert.That(Harness.Recorder.Checks, [Is].EqualTo(1))
+        Finally
+            Harness.Recorder.Custom = False
+            MyPlugins.Remove(second)
+        End Try
+    End Sub
+
     <TestCase("1.0.0.0"), TestCase("0.9")> _
     Public Sub SameOrOlderVersionIsNoUpdate(ByVal version As String)
         Manifest("esn.xml", version, "esn-setup.txt")

@@ -302,7 +302,7 @@ Public Class clbPlugins
                 sf = New StringFormat
                 sf.Alignment = StringAlignment.Center
                 sf.LineAlignment = StringAlignment.Center
-                e.Graphics.DrawString("No plugins found.", e.Font, New SolidBrush(SystemColors.GrayText), ClientRectangle, sf)
+                e.Graphics.DrawString("No plugins found.", e.Font, SystemBrushes.GrayText, ClientRectangle, sf)
                 sf.Dispose()
             End If
             Return
@@ -363,11 +363,15 @@ Public Class clbPlugins
 #Region "icon"
 
         icon = plugin.Icon
+        ' Images made here, unlike the plugin's own, are disposed once drawn.
+        Dim own As Image = icon
         If icon Is Nothing Then
             ' When a plugin has no icon, the icon tied to its assembly file is used, then the
             ' built-in resource.
             Dim dllFile As New Uri(plugin.GetType().Assembly.CodeBase)
-            icon = System.Drawing.Icon.ExtractAssociatedIcon(dllFile.LocalPath).ToBitmap()
+            Using assoc As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(dllFile.LocalPath)
+                icon = assoc.ToBitmap()
+            End Using
         End If
         If icon Is Nothing Then
             icon = My.Resources.plugin
@@ -377,7 +381,9 @@ Public Class clbPlugins
         ' while a 48x48 icon gets 0 and is drawn at its own size.
         scale = Math.Floor(Math.Min(32 / icon.Width, 32 / icon.Height))
         If scale > 1 Then
-            icon = Program.ScaleBitmap(icon, scale)
+            Dim small As Image = icon
+            icon = Program.ScaleBitmap(small, scale)
+            If small IsNot own Then small.Dispose()
         End If
 
         'center icon
@@ -386,6 +392,7 @@ Public Class clbPlugins
         j = (32 - icon.Height) / 2
 
         g.DrawImage(icon, i + bb(UIElements.Icon).X, j + bb(UIElements.Icon).Y)
+        If icon IsNot own Then icon.Dispose()
 
 #End Region
 

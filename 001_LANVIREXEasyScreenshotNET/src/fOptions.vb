@@ -511,10 +511,10 @@ Public Class fOptions
         Dim Key As Keys = e.KeyCode
         Dim lvsi As ListViewItem.ListViewSubItem = lvHotkeys.SelectedItems(0).SubItems(1)
 
-        ' KeyEventArgs has no Win flag, so the Win keys are polled directly. Any nonzero result
-        ' counts as pressed.
-        Dim winman As Boolean = ((WinAPI.GetAsyncKeyState(Keys.LWin) <> 0) OrElse _
-                                 (WinAPI.GetAsyncKeyState(Keys.RWin) <> 0))
+        ' KeyEventArgs has no Win flag, so the Win keys are polled directly. Only the high bit
+        ' (a negative result) tells that the key is down now.
+        Dim winman As Boolean = ((WinAPI.GetAsyncKeyState(Keys.LWin) < 0) OrElse _
+                                 (WinAPI.GetAsyncKeyState(Keys.RWin) < 0))
 
         Select Case Key
             ' A modifier pressed alone gives key None. The row then shows blank until a real key

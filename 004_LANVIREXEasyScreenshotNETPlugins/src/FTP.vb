@@ -27,7 +27,9 @@ Public Class FTP
 
     Public ReadOnly Property Icon() As System.Drawing.Image Implements IPlugin.Icon
         Get
-            Return System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName).ToBitmap
+            Using ico As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName)
+                Return ico.ToBitmap
+            End Using
         End Get
     End Property
 
@@ -106,8 +108,9 @@ Public Class FTP
     End Sub
 
     Public Sub ShowOptions() Implements IPlugin.ShowOptions
-        Dim f As New fOptions(_host)
-        f.ShowDialog()
+        Using f As New fOptions(_host)
+            f.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>

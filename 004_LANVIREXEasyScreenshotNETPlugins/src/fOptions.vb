@@ -134,6 +134,8 @@ Public Class fOptions
                 Catch
                     Return False
                 End Try
+                ' This response carries no data, and its status stays as it is once it is closed.
+                res.Close()
                 If Not res Is Nothing AndAlso _
                         res.StatusCode = FtpStatusCode.PathnameCreated Then ' Good...
                     Return True
@@ -142,12 +144,17 @@ Public Class fOptions
             Return False
         End Try
         ' So far so good... but don't forget, get is OK just to check...
-        If Not res Is Nothing AndAlso _
-                (res.StatusCode = FtpStatusCode.OpeningData OrElse res.StatusCode = FtpStatusCode.DataAlreadyOpen) Then ' Good...
-            Return True
-        End If
-        ' Something happened, don't know what, it didn't work.
-        Return False
+        Try
+            If Not res Is Nothing AndAlso _
+                    (res.StatusCode = FtpStatusCode.OpeningData OrElse res.StatusCode = FtpStatusCode.DataAlreadyOpen) Then ' Good...
+                Return True
+            End If
+            ' Something happened, don't know what, it didn't work.
+            Return False
+        Finally
+            ' The listing and its connections are closed once its status is read.
+            res.Close()
+        End Try
     End Function
 
     Private Sub bOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bOK.Click

@@ -46,7 +46,9 @@ Public Class SFTPSCP
 
     Public ReadOnly Property Icon() As System.Drawing.Image Implements EasyScreenshot_NET.Plugins.IPlugin.Icon
         Get
-            Return System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName).ToBitmap
+            Using ico As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName)
+                Return ico.ToBitmap
+            End Using
         End Get
     End Property
 
@@ -107,10 +109,11 @@ Public Class SFTPSCP
                 UploadFile(CStr(e.Argument(0)), DirectCast(e.Argument(1), MemoryStream))
                 Exit For
             Catch ex As Exception
-                ' Each failed attempt is reported. Its handlers are then detached, so the old
-                ' client sends no more reports into the next attempt.
+                ' Each failed attempt is reported. Its connection is then closed and its handlers
+                ' detached, so the old client sends no more reports into the next attempt.
                 _host.UploadReport(IHost.States.Error, "Error Uploading Image", ex.Message, -1, True)
                 If Not ssh Is Nothing Then
+                    ssh.Close()
                     RemoveHandler ssh.OnTransferStart, AddressOf ssh_OnTransferStart
                     RemoveHandler ssh.OnTransferProgress, AddressOf ssh_OnTransferProgress
                     RemoveHandler ssh.OnTransferEnd, AddressOf ssh_OnTransferEnd
@@ -229,8 +232,9 @@ Public Class SFTPSCP
     End Sub
 
     Public Sub ShowOptions() Implements EasyScreenshot_NET.Plugins.IPlugin.ShowOptions
-        Dim o As fOptions = New fOptions(_host)
-        o.ShowDialog()
+        Using o As fOptions = New fOptions(_host)
+            o.ShowDialog()
+        End Using
     End Sub
 
     Public Sub AbortUpload() Implements EasyScreenshot_NET.Plugins.IPlugin.AbortUpload

@@ -125,10 +125,10 @@ Public Class fOptions
                 If err.id <> 4 Then
                     Throw err
                 End If
+            Finally
+                '/* Close connection to server */
+                X.Close()
             End Try
-
-            '/* Close connection to server */
-            X.Close()
 
             Return True
 

@@ -58,6 +58,7 @@ Public MustInherit Class SshTransferProtocolBase
     Protected MustOverride Sub Connect(ByVal info As ConnectionInfo)
     Protected MustOverride Sub Upload(ByVal source As Stream, ByVal remotePath As String)
     Public MustOverride Sub Mkdir(ByVal path As String)
+    ''' <summary>Ends the connection; also where none was made.</summary>
     Public MustOverride Sub Close()
 
     ''' <summary>
@@ -192,7 +193,7 @@ Public Class Sftp
     End Sub
 
     Public Overrides Sub Close()
-        client.Dispose()
+        If client IsNot Nothing Then client.Dispose()
     End Sub
 End Class
 
@@ -231,7 +232,7 @@ Public Class Scp
     End Sub
 
     Public Overrides Sub Close()
-        client.Dispose()
+        If client IsNot Nothing Then client.Dispose()
     End Sub
 End Class
 

@@ -57,9 +57,9 @@ Public Class Host
             End If
             If text Is Nothing OrElse text = "" Then
                 ' The title is bold, and the text, when present, follows as a second paragraph.
-                n.Rtf = "{\rtf\ansi\deff{\b " & title & "}}"
+                n.Rtf = "{\rtf\ansi\deff{\b " & RtfText(title) & "}}"
             Else
-                n.Rtf = "{\rtf\ansi\deff{\b " & title & "}\par " & text & "}"
+                n.Rtf = "{\rtf\ansi\deff{\b " & RtfText(title) & "}\par " & RtfText(text) & "}"
             End If
             Dim scale As Integer = 1
             ' Images under 33 pixels on the short side are enlarged by a whole factor toward 64. A
@@ -91,6 +91,13 @@ Public Class Host
             If close Then n.Hide(CInt(MyOptions("NotificationShowTime")))
             Return n
         End If
+    End Function
+    ''' <summary>
+    ''' Plain text for the RTF of a notification: backslashes and braces are escaped, so a path or
+    ''' an error text shows as it is.
+    ''' </summary>
+    Private Shared Function RtfText(ByVal text As String) As String
+        Return Replace(Replace(Replace(text, "\", "\\"), "{", "\{"), "}", "\}")
     End Function
     Public Sub BeginOptionsUpdate() Implements IHost.BeginOptionsUpdate
         LANVIREX.EasyScreenshot_NET.Program.MyOptions.BeginUpdate()
@@ -149,9 +156,9 @@ Public Class Host
                 End With
             End If
             If body Is Nothing OrElse body = "" Then
-                n.Rtf = "{\rtf\ansi\deff{\b " & title & "}}"
+                n.Rtf = "{\rtf\ansi\deff{\b " & RtfText(title) & "}}"
             Else
-                n.Rtf = "{\rtf\ansi\deff{\b " & title & "}\par " & body & "}"
+                n.Rtf = "{\rtf\ansi\deff{\b " & RtfText(title) & "}\par " & RtfText(body) & "}"
             End If
             Dim ucu As ucUpload = n.ExtraControl
             Select Case state

@@ -78,7 +78,7 @@ Partial Public Class PluginUpdater
         If p.UpdateType = IPlugin.UpdateTypes.Custom Then
             With bwPlugin
                 .WorkerReportsProgress = True
-                .WorkerSupportsCancellation = False
+                .WorkerSupportsCancellation = True
                 .RunWorkerAsync(p)
             End With
         Else
@@ -160,8 +160,8 @@ Partial Public Class PluginUpdater
 #End Region
 
     ''' <summary>
-    ''' Runs off the UI thread. ReportProgress is the only way back: 0 moves on to the next plugin,
-    ''' and -1 stops the run. No-update and failed checks both count as 0.
+    ''' Runs off the UI thread. Its result is the only way back: 0 moves on to the next plugin, and
+    ''' -1 stops the run. No-update and failed checks both count as 0.
     ''' </summary>
     Private Sub bwPlugin_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwPlugin.DoWork
         Dim p As IPlugin = DirectCast(e.Argument, IPlugin)
@@ -172,10 +172,10 @@ Partial Public Class PluginUpdater
         Dim res As IPlugin.UpdateCheckResult = p.CustomAutoUpdateCheck
         Select Case res
             Case IPlugin.UpdateCheckResult.NotAvailable, IPlugin.UpdateCheckResult.Error
-                bwPlugin.ReportProgress(0)
+                e.Result = 0
                 Return
             Case IPlugin.UpdateCheckResult.UserAbort
-                bwPlugin.ReportProgress(-1)
+                e.Result = -1
                 Return
         End Select
         ' The old file is moved aside before the plugin's download writes the new one. A failed
@@ -194,25 +194,26 @@ Partial Public Class PluginUpdater
                     IO.File.Move(lp & ".deleteme", lp)
                 Catch
                 End Try
-                bwPlugin.ReportProgress(0)
-            Case IPlugin.UpdateResult.Failure
+                ' fi was moved along with the old file, so the plugin's own path is recorded.
+                _pluginsupdated.Enqueue(New IO.FileInfo(lp))
+                e.Result = 0
+            Case IPlugin.UpdateResult.Failure, IPlugin.UpdateResult.UserAbort
                 Try
                     IO.File.Move(lp & ".deleteme", lp)
                 Catch
                 End Try
-                bwPlugin.ReportProgress(-1)
+                e.Result = -1
         End Select
-        ' Reached only when the check found an update.
-        _pluginsupdated.Enqueue(fi)
         Return
     End Sub
 
     ''' <summary>
-    ''' ProgressChanged runs on the starting thread's synchronization context, so the next DoSingle
-    ''' starts there rather than on the worker.
+    ''' RunWorkerCompleted runs on the starting thread's synchronization context once the worker is
+    ''' free, so the next DoSingle starts there rather than on the worker. A check or download that
+    ''' threw stops the run.
     ''' </summary>
-    Private Sub bwPlugin_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bwPlugin.ProgressChanged
-        If e.ProgressPercentage = -1 Then
+    Private Sub bwPlugin_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwPlugin.RunWorkerCompleted
+        If e.Error IsNot Nothing OrElse CInt(e.Result) = -1 Then
             _pluginsupdateabort = True : Done()
         Else
             DoSingle()
