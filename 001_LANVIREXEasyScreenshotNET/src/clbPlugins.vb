@@ -156,15 +156,15 @@ Public Class clbPlugins
         ' Space for the buttons is reserved even on unselected rows, so selecting a row never
         ' changes its height. For example, a title from 5 to 20 and a description from 21 to 51
         ' put the buttons at 57 to 80, so the row height is 86.
-        Dim boundingBoxes(7) As RectangleF
-        boundingBoxes(0) = item
-        boundingBoxes(1) = checkbox
-        boundingBoxes(2) = icon
-        boundingBoxes(3) = title
-        boundingBoxes(4) = version
-        boundingBoxes(5) = description
-        boundingBoxes(6) = options
-        boundingBoxes(7) = uninstall
+        Dim boundingBoxes(UIElements.Uninstall) As RectangleF
+        boundingBoxes(UIElements.ListViewItem) = item
+        boundingBoxes(UIElements.Checkbox) = checkbox
+        boundingBoxes(UIElements.Icon) = icon
+        boundingBoxes(UIElements.Name) = title
+        boundingBoxes(UIElements.Version) = version
+        boundingBoxes(UIElements.Description) = description
+        boundingBoxes(UIElements.Options) = options
+        boundingBoxes(UIElements.Uninstall) = uninstall
 
         Return boundingBoxes
 
@@ -181,7 +181,7 @@ Public Class clbPlugins
         Dim bb As RectangleF() = GetBoundingBoxes(e.Graphics, e.Index)
         ' The height comes from the same layout used for painting and hit testing, so the three
         ' always agree.
-        e.ItemHeight = bb(0).Height
+        e.ItemHeight = bb(UIElements.ListViewItem).Height
     End Sub
 
     'copied from ms because their code can't handle renderer disabled by user
@@ -716,7 +716,7 @@ Public Class clbPlugins
         If lastdownindex > -1 Then
 
             ' The pressed row is kept so it can be repainted after the state is cleared.
-            Dim lastdownindex2 As Integer = lastdownindex
+            Dim pressedIndex As Integer = lastdownindex
             Dim index As Integer = IndexFromPoint(e.Location)
             Dim g As Graphics
             Dim bb As RectangleF()
@@ -727,7 +727,7 @@ Public Class clbPlugins
             If (index < 0) OrElse (index >= Items.Count) Then
                 lastdownindex = -1
                 lastdownui = UIElements.None
-                Invalidate(GetItemRectangle(lastdownindex2))
+                Invalidate(GetItemRectangle(pressedIndex))
                 Return
             End If
 
@@ -741,10 +741,10 @@ Public Class clbPlugins
             lastdownindex = -1
             lastdownui = UIElements.None
 
-            Invalidate(GetItemRectangle(lastdownindex2))
+            Invalidate(GetItemRectangle(pressedIndex))
 
             Dim rect As Rectangle = GetItemRectangle(index)
-            If (index <> lastdownindex2) Then
+            If (index <> pressedIndex) Then
                 Invalidate(rect)
             End If
 

@@ -218,9 +218,8 @@ Public Class fOptions
     End Sub
 
     Private Sub DisplayHotkey(ByVal lvsi As ListViewItem.ListViewSubItem)
-        Dim tmp As Object = lvsi.Tag
-        Dim Mods As GlobalHotkey.MOD = tmp(0)
-        Dim Key As Keys = tmp(1)
+        Dim Mods As GlobalHotkey.MOD = lvsi.Tag(0)
+        Dim Key As Keys = lvsi.Tag(1)
 
         ' Key None (0) shows an empty cell even when modifiers are set.
         If Key <= 0 Then
@@ -373,10 +372,10 @@ Public Class fOptions
         Next
         ' Each button's Tag is set in the constructor. Only panels placed directly on the form are
         ' toggled. A button without a Panel Tag hides all of them.
-        Dim tmp As Panel = CType(e.ClickedItem.Tag, Panel)
+        Dim shown As Panel = CType(e.ClickedItem.Tag, Panel)
         For Each p As Control In Me.Controls
             If TypeOf p Is Panel Then
-                p.Visible = (p Is tmp)
+                p.Visible = (p Is shown)
             End If
         Next
     End Sub
@@ -513,7 +512,7 @@ Public Class fOptions
 
         ' KeyEventArgs has no Win flag, so the Win keys are polled directly. Only the high bit
         ' (a negative result) tells that the key is down now.
-        Dim winman As Boolean = ((WinAPI.GetAsyncKeyState(Keys.LWin) < 0) OrElse _
+        Dim winDown As Boolean = ((WinAPI.GetAsyncKeyState(Keys.LWin) < 0) OrElse _
                                  (WinAPI.GetAsyncKeyState(Keys.RWin) < 0))
 
         Select Case Key
@@ -528,7 +527,7 @@ Public Class fOptions
         ec.Block()
         cbShift.Checked = e.Shift
         cbCtrl.Checked = e.Control
-        cbWin.Checked = winman
+        cbWin.Checked = winDown
         cbAlt.Checked = e.Alt
         cbKey.SelectedItem = GetType(Keys).GetField(Key.ToString)
         ec.Allow()
@@ -565,7 +564,7 @@ Public Class fOptions
         Next
     End Sub
 
-    Private Sub rbNotification_CheckedCahnged(ByVal sender As Object, ByVal e As EventArgs) _
+    Private Sub rbNotification_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) _
         Handles rbNotification.CheckedChanged
         ' Box options apply only when notification boxes are chosen.
         gbNotifications.Enabled = CType(sender, RadioButton).Checked

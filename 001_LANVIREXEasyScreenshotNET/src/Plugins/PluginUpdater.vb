@@ -69,10 +69,7 @@ Partial Public Class PluginUpdater
         Dim p As IPlugin = _pluginstoupdate.Dequeue
         If Not MyPlugins.Contains(p) Then DoSingle() : Return
         If p.UpdateType = IPlugin.UpdateTypes.None Then DoSingle() : Return
-        Dim lp As String
-        Dim uri As New System.Uri(p.GetType.Assembly.CodeBase)
-        lp = uri.LocalPath
-        Dim fi As New IO.FileInfo(lp)
+        Dim fi As New IO.FileInfo(New System.Uri(p.GetType.Assembly.CodeBase).LocalPath)
         ' Plugins that check and download themselves run on the background worker. All others use
         ' the manifest at AutoUpdateManifest.
         If p.UpdateType = IPlugin.UpdateTypes.Custom Then
@@ -165,9 +162,7 @@ Partial Public Class PluginUpdater
     ''' </summary>
     Private Sub bwPlugin_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwPlugin.DoWork
         Dim p As IPlugin = DirectCast(e.Argument, IPlugin)
-        Dim lp As String
-        Dim uri As New System.Uri(p.GetType.Assembly.CodeBase)
-        lp = uri.LocalPath
+        Dim lp As String = New System.Uri(p.GetType.Assembly.CodeBase).LocalPath
         Dim fi As New IO.FileInfo(lp)
         Dim res As IPlugin.UpdateCheckResult = p.CustomAutoUpdateCheck
         Select Case res

@@ -52,14 +52,14 @@ Public Class PluginsList
 
         Dim files() As IO.FileInfo = pldirinfo.GetFiles("*.dll")
         Dim fi As IO.FileInfo
-        Dim ass As System.Reflection.Assembly
+        Dim asm As System.Reflection.Assembly
         Dim t As Type
         For Each fi In files
             ' A load or reflection failure abandons the rest of that file. Plugins already added
             ' from it stay.
             Try
-                ass = System.Reflection.Assembly.LoadFrom(fi.FullName)
-                For Each t In ass.GetTypes
+                asm = System.Reflection.Assembly.LoadFrom(fi.FullName)
+                For Each t In asm.GetTypes
                     If t.IsPublic AndAlso (t.Attributes And Reflection.TypeAttributes.Abstract) = 0 Then
                         If t.GetInterface("LANVIREX.EasyScreenshot_NET.Plugins.IPlugin") Is Nothing Then Continue For
                         ' The first type with a given full name wins, so calling this again only
@@ -69,7 +69,7 @@ Public Class PluginsList
                         ' A type whose creation, cast, Bind or default options throw is skipped
                         ' rather than added.
                         Try
-                            p = DirectCast(ass.CreateInstance(t.FullName), IPlugin)
+                            p = DirectCast(asm.CreateInstance(t.FullName), IPlugin)
                             p.Bind(MyHost)
                             MyOptions.LoadDefaults(p.DefaultOptions)
                         Catch
@@ -103,8 +103,8 @@ Public Class PluginsList
             xo = -1
             yo = -1
             For i As Integer = 0 To ol.Count - 1
-                If xn.ToLower = CStr(ol(i)).ToLower Then xo = i
-                If yn.ToLower = CStr(ol(i)).ToLower Then yo = i
+                If xn.ToLower = ol(i).ToLower Then xo = i
+                If yn.ToLower = ol(i).ToLower Then yo = i
                 If xo > -1 AndAlso yo > -1 Then Exit For
             Next
             If xo = -1 Then
@@ -151,7 +151,7 @@ Public Class PluginsList
     ''' next load. If that name already exists, the file stays.
     ''' </summary>
     Public Function Uninstall(ByVal dll As IO.FileInfo) As IPlugin()
-        Dim de As New List(Of IPlugin)
+        Dim removed As New List(Of IPlugin)
         Dim i As Integer = 0
         ' The index advances only when nothing was removed, so the item shifted into place is
         ' still checked.
@@ -159,14 +159,14 @@ Public Class PluginsList
             Dim uri As New System.Uri(Me(i).GetType.Assembly.CodeBase)
             Dim dl As New IO.FileInfo(uri.LocalPath)
             If dl.FullName.ToLower = dll.FullName.ToLower Then
-                de.Add(Me(i))
+                removed.Add(Me(i))
                 Me.RemoveAt(i)
             Else
                 i += 1
             End If
         End While
         If dll.Exists AndAlso Not IO.File.Exists(dll.FullName & ".deleteme") Then dll.MoveTo(dll.FullName & ".deleteme")
-        Return de.ToArray
+        Return removed.ToArray
     End Function
 End Class
 End Namespace
