@@ -93,14 +93,14 @@ Public Class Clipboard
                 ' the signature.
                 data.Seek(-8, SeekOrigin.Current)
 
-                Dim b As Boolean = True
+                Dim isPng As Boolean = True
                 For i As Byte = 0 To 7
                     If pngheader(i) <> header(i) Then
-                        b = False
+                        isPng = False
                         Exit For
                     End If
                 Next
-                If b Then
+                If isPng Then
                     ' The raw PNG bytes are offered as an extra format next to the bitmap, only
                     ' when the signature matches.
                     dob.SetData("PNG", False, data)

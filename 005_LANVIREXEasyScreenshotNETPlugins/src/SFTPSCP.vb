@@ -24,7 +24,7 @@ Public Class SFTPSCP
     Private _host As IHost
 
     Private ssh As SshTransferProtocolBase = Nothing
-    Private u As Uri
+    Private link As Uri
 
     Private args As DoWorkEventArgs
 
@@ -181,10 +181,10 @@ Public Class SFTPSCP
 
         ' The link must be built before Put, because the progress handlers show it.
         If CBool(_host.Option("CopyURLToClipboard")) Then
-            u = New Uri(CStr(_host.Option("HTTPPath")).TrimEnd("/"c) & "/" & filename)
+            link = New Uri(CStr(_host.Option("HTTPPath")).TrimEnd("/"c) & "/" & filename)
         Else
             ' Server link made of scheme, host, port and remote path.
-            u = New UriBuilder(urlMethod, ssh.Host, ssh.Port, remoteFile).Uri
+            link = New UriBuilder(urlMethod, ssh.Host, ssh.Port, remoteFile).Uri
         End If
 
         ' Each attempt sends the whole image, from the stream's start.
@@ -210,7 +210,7 @@ Public Class SFTPSCP
             Exit Sub
         End If
         ' VB "/" divides as Double, so 512 of 2048 bytes gives 0.25.
-        _host.UploadReport(IHost.States.Uploading, "Image Uploading", u.ToString, transferredBytes / totalBytes, False)
+        _host.UploadReport(IHost.States.Uploading, "Image Uploading", link.ToString, transferredBytes / totalBytes, False)
     End Sub
 
     Private Sub ssh_OnTransferProgress(ByVal src As String, ByVal dst As String, ByVal transferredBytes As Integer, ByVal totalBytes As Integer, ByVal message As String)
@@ -222,13 +222,13 @@ Public Class SFTPSCP
             args.Cancel = True
             Exit Sub
         End If
-        _host.UploadReport(IHost.States.Uploading, "Image Uploading", u.ToString, transferredBytes / totalBytes, False)
+        _host.UploadReport(IHost.States.Uploading, "Image Uploading", link.ToString, transferredBytes / totalBytes, False)
     End Sub
 
     Private Sub ssh_OnTransferEnd(ByVal src As String, ByVal dst As String, ByVal transferredBytes As Integer, ByVal totalBytes As Integer, ByVal message As String)
         ' No Completed report is sent once a cancel has been asked for.
         If bwUpload.CancellationPending Then Exit Sub
-        _host.UploadReport(IHost.States.Success, "Image Uploaded", u.ToString, 1, True)
+        _host.UploadReport(IHost.States.Success, "Image Uploaded", link.ToString, 1, True)
     End Sub
 
     Public Sub ShowOptions() Implements EasyScreenshot_NET.Plugins.IPlugin.ShowOptions

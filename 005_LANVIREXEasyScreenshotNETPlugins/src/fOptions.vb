@@ -93,32 +93,32 @@ Public Class fOptions
             Dim password As String
 
             '/* Initialize SFTP */
-            Dim X As Tamir.SharpSsh.SshTransferProtocolBase
+            Dim ssh As Tamir.SharpSsh.SshTransferProtocolBase
 
             If rbSCP.Checked Then
-                X = New Tamir.SharpSsh.Scp(tbServer.Text, tbUsername.Text)
+                ssh = New Tamir.SharpSsh.Scp(tbServer.Text, tbUsername.Text)
             Else
-                X = New Tamir.SharpSsh.Sftp(tbServer.Text, tbUsername.Text)
+                ssh = New Tamir.SharpSsh.Sftp(tbServer.Text, tbUsername.Text)
             End If
 
             '/* Get and use password if necessary */
             password = tbPassword.Text
             If password <> "" Then
-                X.Password = password
+                ssh.Password = password
 
             End If
 
             '/* Get and use passkey/authkey if necessary */
             file = tbPasskey.Text
             If file <> "" Then
-                X.AddIdentityFile(IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), file))
+                ssh.AddIdentityFile(IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), file))
             End If
 
-            X.Connect(nPort.Value)
+            ssh.Connect(nPort.Value)
 
             '/* Create folder on server (if necessary), ignore errors */
             Try
-                X.Mkdir(tbServerPath.Text)
+                ssh.Mkdir(tbServerPath.Text)
             Catch err As SftpException
                 ' Only an SftpException with id 4 is swallowed. Any other id, or any other
                 ' exception type, falls through to the outer Catch and the test reports failure.
@@ -127,7 +127,7 @@ Public Class fOptions
                 End If
             Finally
                 '/* Close connection to server */
-                X.Close()
+                ssh.Close()
             End Try
 
             Return True
