@@ -40,11 +40,11 @@ Public Class SFTPSCP
         bwUpload.WorkerSupportsCancellation = True
     End Sub
 
-    Public Sub Bind(ByVal h As EasyScreenshot_NET.Plugins.IHost) Implements EasyScreenshot_NET.Plugins.IPlugin.Bind
+    Public Sub Bind(ByVal h As IHost) Implements IPlugin.Bind
         _host = h
     End Sub
 
-    Public ReadOnly Property Icon() As System.Drawing.Image Implements EasyScreenshot_NET.Plugins.IPlugin.Icon
+    Public ReadOnly Property Icon() As System.Drawing.Image Implements IPlugin.Icon
         Get
             Using ico As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(fi.FullName)
                 Return ico.ToBitmap
@@ -52,37 +52,37 @@ Public Class SFTPSCP
         End Get
     End Property
 
-    Public ReadOnly Property Name() As String Implements EasyScreenshot_NET.Plugins.IPlugin.Name
+    Public ReadOnly Property Name() As String Implements IPlugin.Name
         Get
             Return fvi.FileDescription
         End Get
     End Property
 
-    Public ReadOnly Property Version() As System.Version Implements EasyScreenshot_NET.Plugins.IPlugin.Version
+    Public ReadOnly Property Version() As System.Version Implements IPlugin.Version
         Get
             Return New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart)
         End Get
     End Property
 
-    Public ReadOnly Property Description() As String Implements EasyScreenshot_NET.Plugins.IPlugin.Description
+    Public ReadOnly Property Description() As String Implements IPlugin.Description
         Get
             Return fvi.Comments
         End Get
     End Property
 
-    Public ReadOnly Property HasOptions() As Boolean Implements EasyScreenshot_NET.Plugins.IPlugin.HasOptions
+    Public ReadOnly Property HasOptions() As Boolean Implements IPlugin.HasOptions
         Get
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property DefaultOptions() As String Implements EasyScreenshot_NET.Plugins.IPlugin.DefaultOptions
+    Public ReadOnly Property DefaultOptions() As String Implements IPlugin.DefaultOptions
         Get
             Return My.Resources.defaults
         End Get
     End Property
 
-    Public Sub ProcessImage(ByVal filename As String, ByVal image As System.Drawing.Image, ByVal data As System.IO.MemoryStream) Implements EasyScreenshot_NET.Plugins.IPlugin.ProcessImage
+    Public Sub ProcessImage(ByVal filename As String, ByVal image As System.Drawing.Image, ByVal data As System.IO.MemoryStream) Implements IPlugin.ProcessImage
         ' DoWork reads the file name from index 0 and the stream from index 1. The caller is
         ' blocked, polling every 100 ms, until the upload ends.
         bwUpload.RunWorkerAsync(New Object() {filename, data})
@@ -231,33 +231,33 @@ Public Class SFTPSCP
         _host.UploadReport(IHost.States.Success, "Image Uploaded", link.ToString, 1, True)
     End Sub
 
-    Public Sub ShowOptions() Implements EasyScreenshot_NET.Plugins.IPlugin.ShowOptions
+    Public Sub ShowOptions() Implements IPlugin.ShowOptions
         Using o As fOptions = New fOptions(_host)
             o.ShowDialog()
         End Using
     End Sub
 
-    Public Sub AbortUpload() Implements EasyScreenshot_NET.Plugins.IPlugin.AbortUpload
+    Public Sub AbortUpload() Implements IPlugin.AbortUpload
         ' This only flags the request. It takes effect at the next check after connecting or
         ' at the next transfer event.
         bwUpload.CancelAsync()
     End Sub
 
-    Public ReadOnly Property AutoUpdateManifest() As System.Uri Implements EasyScreenshot_NET.Plugins.IPlugin.AutoUpdateManifest
+    Public ReadOnly Property AutoUpdateManifest() As System.Uri Implements IPlugin.AutoUpdateManifest
         Get
             Return New Uri("http://www.lanvirex.net/update/esn_sftpscp.xml")
         End Get
     End Property
 
-    Public Function CustomAutoUpdateCheck() As EasyScreenshot_NET.Plugins.IPlugin.UpdateCheckResult Implements EasyScreenshot_NET.Plugins.IPlugin.CustomAutoUpdateCheck
+    Public Function CustomAutoUpdateCheck() As IPlugin.UpdateCheckResult Implements IPlugin.CustomAutoUpdateCheck
         Return IPlugin.UpdateCheckResult.NotAvailable
     End Function
 
-    Public Function CustomAutoUpdateDownload() As EasyScreenshot_NET.Plugins.IPlugin.UpdateResult Implements EasyScreenshot_NET.Plugins.IPlugin.CustomAutoUpdateDownload
+    Public Function CustomAutoUpdateDownload() As IPlugin.UpdateResult Implements IPlugin.CustomAutoUpdateDownload
         Return IPlugin.UpdateResult.Failure
     End Function
 
-    Public ReadOnly Property UpdateType() As EasyScreenshot_NET.Plugins.IPlugin.UpdateTypes Implements EasyScreenshot_NET.Plugins.IPlugin.UpdateType
+    Public ReadOnly Property UpdateType() As IPlugin.UpdateTypes Implements IPlugin.UpdateType
         Get
             Return IPlugin.UpdateTypes.Manifest
         End Get

@@ -4,7 +4,7 @@ Namespace Plugins
 ''' tray icon or a Notification form.
 ''' </summary>
 Public Class Host
-    Implements LANVIREX.EasyScreenshot_NET.Plugins.IHost
+    Implements IHost
     ''' <summary>
     ''' Receives cancel clicks from the progress control. When it is Nothing, a click does nothing.
     ''' </summary>
@@ -22,7 +22,7 @@ Public Class Host
         End If
     End Sub
     Public Sub Notify(ByVal title As String, ByVal text As String, ByVal image As System.Drawing.Image, ByVal balloonimage As System.Windows.Forms.ToolTipIcon) Implements IHost.Notify
-        LANVIREX.EasyScreenshot_NET.Program.Notify(title, text, image, balloonimage)
+        Program.Notify(title, text, image, balloonimage)
     End Sub
     ''' <summary>
     ''' Here progress is a fraction from 0 to 1, and a negative value means no progress bar. In
@@ -66,7 +66,7 @@ Public Class Host
             ' 16x16 image gets factor 4 (64x64), and a 32x20 image gets factor 3 (96x60).
             If Math.Min(image.Width, image.Height) < 33 Then scale = Math.Floor(64 / Math.Min(image.Width, image.Height))
             If scale > 1 Then
-                n.Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(image, scale)
+                n.Image = Program.ScaleBitmap(image, scale)
             Else
                 n.Image = image
             End If
@@ -100,18 +100,18 @@ Public Class Host
         Return Replace(Replace(Replace(text, "\", "\\"), "{", "\{"), "}", "\}")
     End Function
     Public Sub BeginOptionsUpdate() Implements IHost.BeginOptionsUpdate
-        LANVIREX.EasyScreenshot_NET.Program.MyOptions.BeginUpdate()
+        Program.MyOptions.BeginUpdate()
     End Sub
 
     Public Sub EndOptionsUpdate() Implements IHost.EndOptionsUpdate
-        LANVIREX.EasyScreenshot_NET.Program.MyOptions.EndUpdate()
+        Program.MyOptions.EndUpdate()
     End Sub
     Public Property [Option](ByVal name As String) As Object Implements IHost.[Option]
         Get
-            Return LANVIREX.EasyScreenshot_NET.Program.MyOptions(name)
+            Return Program.MyOptions(name)
         End Get
         Set(ByVal value As Object)
-            LANVIREX.EasyScreenshot_NET.Program.MyOptions(name) = value
+            Program.MyOptions(name) = value
         End Set
     End Property
 
@@ -173,7 +173,7 @@ Public Class Host
                             .Maximum = 1000000000
                             .Value = 0
                         End With
-                        .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.world, 4)
+                        .Image = Program.ScaleBitmap(My.Resources.world, 4)
                         .Show()
                     End With
                 Case IHost.States.Abort
@@ -181,13 +181,13 @@ Public Class Host
                     ' click cannot reach AbortUpload.
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
                     With n
-                        .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.cross, 4)
+                        .Image = Program.ScaleBitmap(My.Resources.cross, 4)
                         .ExtraControl = Nothing
                     End With
                 Case IHost.States.Error
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
                     With n
-                        .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.exclamation, 4)
+                        .Image = Program.ScaleBitmap(My.Resources.exclamation, 4)
                         .ExtraControl = Nothing
                         .Show()
                     End With
@@ -198,7 +198,7 @@ Public Class Host
                 Case IHost.States.Success
                     If ucu IsNot Nothing Then RemoveHandler ucu.CancelClicked, AddressOf AbortUpload
                     With n
-                        .Image = LANVIREX.EasyScreenshot_NET.Program.ScaleBitmap(My.Resources.tick, 4)
+                        .Image = Program.ScaleBitmap(My.Resources.tick, 4)
                         .ExtraControl = Nothing
                     End With
             End Select
